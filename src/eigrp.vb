@@ -1,0 +1,197 @@
+Option Strict On
+Option Explicit On
+Option Infer Off
+Imports System.Runtime.InteropServices
+Imports SelneroSerialization
+
+''' <summary>
+''' One EIGRP routing process. Lists of processes are matched by ProcessID alone (see Exists), so
+''' two entries with the same ProcessID count as the same process.
+''' </summary>
+<Serializable()> _
+<ComClass(EIGRP.ClassId, EIGRP.InterfaceId, EIGRP.EventsId)> _
+Public Class EIGRP
+    Implements ICopy(Of EIGRP)
+    Implements IRoutingProtocol
+    Implements ICommandBuilder(Of EIGRP)
+
+#Region "COM GUIDs"
+    Public Const ClassId As String = "40c17178-615f-4a53-a73c-0ef4dc9caebc"
+    Public Const InterfaceId As String = "03209807-24ef-4235-9278-e31a10fe2dc8"
+    Public Const EventsId As String = "1e3f6c07-759f-4ba7-a972-5a651d3be8f2"
+#End Region
+
+#Region " Variable and Property Dictionary "
+    ''' <summary>
+    ''' Defaults to "EIGRP". Copy never changes it; Clone carries it over.
+    ''' </summary>
+    Private _ProtocolName As String = "EIGRP"
+    Private _AutoSummary As Boolean
+    Private _Networks As New List(Of Network)
+    Private _ProcessID As Integer
+#End Region
+
+    Public Sub New()
+        MyBase.New()
+    End Sub
+
+#Region " Properties "
+    ''' <summary>
+    ''' Diffs two process lists. A new process whose ProcessID is absent from oldList gets its full
+    ''' block. An old process whose ProcessID is absent from newList gets a single "no" line. A
+    ''' process present in both lists emits nothing, even if its other settings differ.
+    ''' </summary>
+    Public Overloads Function GetCommands(ByVal newList As List(Of EIGRP), ByVal oldList As List(Of EIGRP)) As ArrayList Implements ICommandBuilder(Of EIGRP).GetCommands
+        Dim index As Integer
+        Dim cmdList As New ArrayList
+        Dim thisObject As New EIGRP
+
+        For index = 0 To newList.Count - 1
+            thisObject = CType(newList.Item(index), EIGRP)
+            ' This returns an empty list when the ProcessID is already in oldList.
+            cmdList.AddRange(CType(thisObject.GetCommands(thisObject, oldList), ICollection))
+        Next
+
+        For index = 0 To oldList.Count - 1
+            thisObject = CType(oldList.Item(index), EIGRP)
+            If thisObject.Exists(newList) < 0 Then
+                ' The check above means the ProcessID is not in newList, so the call returns a
+                ' full block. Item(0) is its "router eigrp N" line, e.g. "no router eigrp 10".
+                Dim cmap As String = "no " + thisObject.GetCommands(thisObject, newList).Item(0).ToString
+                cmdList.Add(cmap)
+            End If
+        Next
+
+        Return cmdList
+
+    End Function
+
+    Public Overloads Function GetCommands(ByVal thisItem As EIGRP) As ArrayList Implements ICommandBuilder(Of EIGRP).GetCommands
+        Return GetCommands(thisItem, New List(Of EIGRP))
+    End Function
+
+    Public Overloads Function GetCommands(ByVal thisItem As Object) As System.Collections.ArrayList Implements IRoutingProtocol.GetCommands
+        Return GetCommands(CType(thisItem, EIGRP))
+    End Function
+
+    ''' <summary>
+    ''' The existence check uses thisItem, but the lines come from Me; callers in this class pass
+    ''' the instance as both. Output order: router line, auto-summary line, network lines, "exit".
+    ''' Sub-commands start with a space. Example: ProcessID 10 with AutoSummary False gives "router
+    ''' eigrp 10", " no auto-summary", the network lines, then "exit".
+    ''' </summary>
+    Public Overloads Function GetCommands(ByVal thisItem As EIGRP, ByVal thisList As List(Of EIGRP)) As ArrayList Implements ICommandBuilder(Of EIGRP).GetCommands
+        Dim index As Integer
+        Dim cmdList As New ArrayList
+        index = thisItem.Exists(thisList)
+
+        If index < 0 Then
+            cmdList.Add("router eigrp " + CStr(Me.ProcessID))
+            If Me.AutoSummary = True Then
+                cmdList.Add(" auto-summary")
+            Else
+                cmdList.Add(" no auto-summary")
+            End If
+            For Each netItem As Network In Networks
+                cmdList.AddRange(CType(netItem.GetCommands(netItem), ICollection))
+            Next
+            cmdList.Add("exit")
+        End If
+
+        Return cmdList
+
+    End Function
+
+    ''' <summary>
+    ''' Networks are cloned item by item, so the clone does not share Network objects with this
+    ''' instance.
+    ''' </summary>
+    Public Function Clone() As IRoutingProtocol Implements IRoutingProtocol.Clone
+        Dim ro As New EIGRP
+        With ro
+            .ProtocolName = Me.ProtocolName
+            .ProcessID = Me.ProcessID
+            .AutoSummary = Me.AutoSummary
+            For Each netItem As Network In Networks
+                .Networks.Add(netItem.Clone)
+            Next
+        End With
+        Return ro
+    End Function
+
+    ''' <summary>
+    ''' ProtocolName is not copied.
+    ''' </summary>
+    Public Overloads Sub Copy(ByVal sO As EIGRP) Implements ICopy(Of EIGRP).Copy
+        Me.AutoSummary = sO.AutoSummary
+        Network.CopyList(Me.Networks, sO.Networks)
+        Me.ProcessID = sO.ProcessID
+    End Sub
+
+    ''' <summary>
+    ''' Only ProtocolName is compared. ProcessID, AutoSummary and Networks do not affect the result.
+    ''' </summary>
+    Public Function ValueEquals(ByVal obj As EIGRP) As Boolean
+        If obj Is Nothing Then Return False
+        Return _ProtocolName.Equals(obj.ProtocolName)
+    End Function
+
+    ''' <summary>
+    ''' Returns the index of the first entry with the same ProcessID, or -1 if there is none or the
+    ''' list is empty.
+    ''' </summary>
+    Public Overloads Function Exists(ByVal thisList As List(Of EIGRP)) As Integer Implements ICommandBuilder(Of EIGRP).Exists
+        Dim index As Integer
+        Dim tempObject As EIGRP
+        For index = 0 To thisList.Count - 1
+            tempObject = CType(thisList.Item(index), EIGRP)
+            If Me.ProcessID = tempObject.ProcessID Then Exit For
+        Next
+        ' With no match, the loop ends with index equal to Count, and this test turns that into
+        ' -1.
+        If index < thisList.Count And thisList.Count > 0 Then Return index
+        Return -1
+
+    End Function
+
+    ''' <summary>
+    ''' Always returns an empty list.
+    ''' </summary>
+    Public Function GetSummaryForGRE() As List(Of String) Implements IRoutingProtocol.GetSummaryForGRE
+        Return New List(Of String)
+    End Function
+
+    Public Property ProtocolName() As String
+        Get
+            Return _ProtocolName
+        End Get
+        Set(ByVal value As String)
+            _ProtocolName = value
+        End Set
+    End Property
+
+    Public Property AutoSummary() As Boolean
+        Get
+            Return _AutoSummary
+        End Get
+        Set(ByVal value As Boolean)
+            _AutoSummary = value
+        End Set
+    End Property
+
+    Public ReadOnly Property Networks() As List(Of Network)
+        Get
+            Return _Networks
+        End Get
+    End Property
+
+    Public Property ProcessID() As Integer
+        Get
+            Return _ProcessID
+        End Get
+        Set(ByVal value As Integer)
+            _ProcessID = value
+        End Set
+    End Property
+#End Region
+End Class
