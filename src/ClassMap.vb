@@ -6,12 +6,11 @@ Imports System.Reflection
 Imports BosonSerialization
 
 ''' <summary>
-''' The Guid attribute repeats ClassId, and the two must stay equal. Changing either one breaks COM
+''' ComClass gives the class its GUID and class interface from ClassId. Changing it breaks COM
 ''' clients registered against the old identifier.
 ''' </summary>
-<Serializable(), Guid("233b3564-bc44-4b45-9d2b-9b9b734c4a68"), _
-ComClass(ClassMap.ClassId, ClassMap.InterfaceId, ClassMap.EventsId), _
-ClassInterface(ClassInterfaceType.None)> _
+<Serializable(), _
+ComClass(ClassMap.ClassId, ClassMap.InterfaceId, ClassMap.EventsId)> _
     Public Class ClassMap
     Implements ICopy(Of ClassMap)
     Implements ICloneable
@@ -204,9 +203,8 @@ ClassInterface(ClassInterfaceType.None)> _
 
 End Class
 
-<Serializable(), Guid("29fee8bd-849e-49cf-a44d-fc292a1725eb"), _
-ComClass(ClassMapMatchType.ClassId, ClassMapMatchType.InterfaceId, ClassMapMatchType.EventsId), _
-ClassInterface(ClassInterfaceType.None)> _
+<Serializable(), _
+ComClass(ClassMapMatchType.ClassId, ClassMapMatchType.InterfaceId, ClassMapMatchType.EventsId)> _
 Public Class ClassMapMatchType
     Implements ICopy(Of ClassMapMatchType)
     Implements ICloneable

@@ -12,7 +12,7 @@ Public Class Ethernet
     Public Const EventsId As String = "860e128e-a375-4a3a-ab26-c3a9907cf4f6"
 
 
-    Public ReadOnly Property TypeName() As String
+    Public ReadOnly Property TypeName() As String Implements IInterfaceType.TypeName
         Get
             Return "Ethernet"
         End Get

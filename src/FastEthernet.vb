@@ -12,7 +12,7 @@ Public Class FastEthernet
     Public Const EventsId As String = "1646a5e6-085c-484f-bfe8-36ff8cd53f78"
 
 
-    Public ReadOnly Property TypeName() As String
+    Public ReadOnly Property TypeName() As String Implements IInterfaceType.TypeName
         Get
             Return "FastEthernet"
         End Get

@@ -2,8 +2,7 @@
 ''' One remote-access client configuration group. Exists and GetCommands match groups by Name
 ''' only, while ValueEquals compares every field.
 ''' </summary>
-<Serializable(), Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
-  Runtime.InteropServices.Guid(GroupPolicy.ClassId), _
+<Serializable(), _
   ComClass(GroupPolicy.ClassId, GroupPolicy.InterfaceId, GroupPolicy.EventsId)> Public Class GroupPolicy
     Implements ICopy(Of GroupPolicy), ICloneable
 

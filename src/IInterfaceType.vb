@@ -2,6 +2,7 @@ Option Strict On
 Option Explicit On
 
 Public Interface IInterfaceType
+    ReadOnly Property TypeName As String
     ''' <summary>
     ''' Compares settings by value instead of by reference.
     ''' </summary>

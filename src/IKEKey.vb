@@ -2,8 +2,7 @@
 ''' A pre-shared key for one peer address. Entries are matched by IPAddress only, and
 ''' ValueEquals also compares Key.
 ''' </summary>
-<Serializable(), Runtime.InteropServices.ClassInterface(Runtime.InteropServices.ClassInterfaceType.None), _
-  Runtime.InteropServices.Guid(IKEKey.ClassId), _
+<Serializable(), _
   ComClass(IKEKey.ClassId, IKEKey.InterfaceId, IKEKey.EventsId)> Public Class IKEKey
     Implements ICopy(Of IKEKey), ICommandBuilder(Of IKEKey)
 

@@ -12,7 +12,7 @@ Public Class Loopback
     ''' <summary>
     ''' The fixed text "Loopback" names this interface kind. A Loopback holds no other state.
     ''' </summary>
-    Public ReadOnly Property TypeName() As String
+    Public ReadOnly Property TypeName() As String Implements IInterfaceType.TypeName
         Get
             Return "Loopback"
         End Get

@@ -4,14 +4,14 @@ Option Infer Off
 
 Imports System.Runtime.InteropServices
 
-<Serializable(), ClassInterface(ClassInterfaceType.None), Guid("dc046c64-2667-414c-9bee-f3bad9ee7899"), ComClass(OSPF.ClassId, OSPF.InterfaceId, OSPF.EventsId)> _
+<Serializable(), ComClass(OSPF.ClassId, OSPF.InterfaceId, OSPF.EventsId)> _
 Public Class OSPF
     Implements IRoutingProtocol
     Implements ICopy(Of OSPF)
     Implements ICommandBuilder(Of OSPF)
 
     ''' <summary>
-    ''' These three constants must stay equal to the Guid values that the class attributes use.
+    ''' These three constants are the GUIDs that the ComClass attribute gives the class.
     ''' Changing any of them changes the COM identity that registered clients see.
     ''' </summary>
     Public Const ClassId As String = "dc046c64-2667-414c-9bee-f3bad9ee7899"
@@ -23,7 +23,7 @@ Public Class OSPF
     Private _Networks As New List(Of Network)
     Private _AreaID As Int32
 
-    Public Property ProtocolName() As String
+    Public Property ProtocolName() As String Implements IRoutingProtocol.ProtocolName
         Get
             Return Me._ProtocolName
         End Get

@@ -5,11 +5,11 @@ Imports BosonSerialization.Xml
 Imports System.Runtime.InteropServices
 Imports SDMClasses.EqualityComparers
 
-<Serializable(), Microsoft.VisualBasic.ComClass(PolicyMap.ClassId, PolicyMap.InterfaceId, PolicyMap.EventsId), ClassInterface(ClassInterfaceType.None), Guid("e9d820d9-75f8-42b0-93c1-0381e27393dc")> _
+<Serializable(), Microsoft.VisualBasic.ComClass(PolicyMap.ClassId, PolicyMap.InterfaceId, PolicyMap.EventsId)> _
 Public Class PolicyMap
 
     ''' <summary>
-    ''' ClassId must equal the Guid attribute on the class. These three values fix the COM identity
+    ''' ComClass takes its GUIDs from these three values, which fix the COM identity
     ''' that registered clients rely on.
     ''' </summary>
     Public Const ClassId As String = "e9d820d9-75f8-42b0-93c1-0381e27393dc"

@@ -3,13 +3,12 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports SDMClasses.EqualityComparers
 
-<ComClass(PolicyMapSubclass.ClassId, PolicyMapSubclass.InterfaceId, PolicyMapSubclass.EventsId), _
- ClassInterface(ClassInterfaceType.None), Guid("85f6f413-b3b4-434e-9111-2439add1835e")> _
+<ComClass(PolicyMapSubclass.ClassId, PolicyMapSubclass.InterfaceId, PolicyMapSubclass.EventsId)> _
 <Serializable()> Public Class PolicyMapSubclass
     Implements ICopy(Of PolicyMapSubclass)
 
     ''' <summary>
-    ''' ClassId must equal the Guid attribute on the class. These three values fix the COM identity
+    ''' ComClass takes its GUIDs from these three values, which fix the COM identity
     ''' that registered clients rely on.
     ''' </summary>
     Public Const ClassId As String = "85f6f413-b3b4-434e-9111-2439add1835e"

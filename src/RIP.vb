@@ -32,7 +32,7 @@ Imports System.Collections.Generic
         VersionTwo = 2
     End Enum
     '*****************************Begin Property implementations
-    Public Property ProtocolName() As String
+    Public Property ProtocolName() As String Implements IRoutingProtocol.ProtocolName
         Get
             Return _ProtocolName
         End Get

@@ -7,7 +7,7 @@ Public Class Serial
     Public Const EventsId As String = "d623045c-5f0b-41ba-ab05-ee19b58891e1"
 
 #Region "Properties"
-    Public ReadOnly Property TypeName() As String
+    Public ReadOnly Property TypeName() As String Implements IInterfaceType.TypeName
         Get
             Return "Serial"
         End Get

@@ -13,7 +13,7 @@ Public Class StaticRouting
 #End Region
 
 #Region "Properties"
-    Public Property ProtocolName() As String
+    Public Property ProtocolName() As String Implements IRoutingProtocol.ProtocolName
         Get
             Return _ProtocolName
         End Get

@@ -18,7 +18,7 @@
     Private _TunnelEncapsulationMode As String = String.Empty
     Private _PathMTU As Boolean
 
-    Public ReadOnly Property TypeName() As String
+    Public ReadOnly Property TypeName() As String Implements IInterfaceType.TypeName
         Get
             Return _TypeName
         End Get

@@ -161,7 +161,7 @@ Public Class EIGRP
         Return New List(Of String)
     End Function
 
-    Public Property ProtocolName() As String
+    Public Property ProtocolName() As String Implements IRoutingProtocol.ProtocolName
         Get
             Return _ProtocolName
         End Get

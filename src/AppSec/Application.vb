@@ -6,10 +6,9 @@ Imports SDMClasses.EqualityComparers
 
 Namespace AppSec
     ''' <summary>
-    ''' COM-visible entry. The Guid attribute repeats classId, so both must change together.
+    ''' COM-visible entry. ComClass gives it its GUID from classId.
     ''' </summary>
     <Serializable()> _
-    <Guid("067A313D-D389-49b5-9C91-04FF78881EA3")> _
     <ComClass(Application.classId, Application.interfaceId, Application.eventId)> _
     Public Class Application
         Implements ICloneable, IComparable(Of Application)

@@ -5,8 +5,8 @@ Namespace AppSec
 ''' <summary>
 ''' url filtering, description of filtering functionality class
 ''' </summary>
-<Serializable(), Guid("B79BA704-3B94-4e2a-BD9D-56F9F8B07A1F"), _
-ComClass(UrlFiltering.classId, UrlFiltering.interfaceId, UrlFiltering.eventId), ClassInterface(ClassInterfaceType.None)> _
+<Serializable(), _
+ComClass(UrlFiltering.classId, UrlFiltering.interfaceId, UrlFiltering.eventId)> _
 Public Class UrlFiltering
 
     ' the class, interface, and event ID constants are used for COM objects
@@ -57,8 +57,8 @@ End Class
 ''' Class for UrlFilterServer 
 ''' Holds list of available UrlFilterServers
 ''' </summary>
-<Serializable(), Guid("C3FB0025-BE5A-4580-956B-B163FE3E5948"), _
-ComClass(UrlFilterServers.classId, UrlFilterServers.interfaceId, UrlFilterServers.eventId), ClassInterface(ClassInterfaceType.None)> _
+<Serializable(), _
+ComClass(UrlFilterServers.classId, UrlFilterServers.interfaceId, UrlFilterServers.eventId)> _
 Public Class UrlFilterServers
 
     ' the class, interface, and event ID constants are used for COM objects

@@ -4,11 +4,10 @@ Namespace AppSec
 ''' <summary>
 ''' Holds the catalogue of predefined applications and protocols, one list per category, plus a
 ''' UserDefined list that only callers fill. ComClass exposes the class to COM under the three GUIDs
-''' declared below, and the GuidAttribute literal is the same value as classId, so the two are kept
-''' equal. Serializable lets the whole object, lists included, go through runtime serialization,
+''' declared below, which give it its GUID and class interface. Serializable lets the whole object, lists included, go through runtime serialization,
 ''' which also requires every Application held in the lists to be serializable.
 ''' </summary>
-<Serializable(), ComClass(ApplicationsAndProtocols.classId, ApplicationsAndProtocols.interfaceId, ApplicationsAndProtocols.eventId), GuidAttribute("919D53EF-7AD0-4e29-97E5-A04E3E94C299"), ClassInterface(ClassInterfaceType.None)> _
+<Serializable(), ComClass(ApplicationsAndProtocols.classId, ApplicationsAndProtocols.interfaceId, ApplicationsAndProtocols.eventId)> _
 Public Class ApplicationsAndProtocols
 
 #Region "COM GUIDs"

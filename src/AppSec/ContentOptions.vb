@@ -8,7 +8,6 @@ Namespace AppSec
 <Serializable()> _
 <Microsoft.VisualBasic.ComClass("8D8623AA-5156-4192-905A-024494EE0F57", "25837CB5-3AE2-4217-A544-161CD1A6C320", _
     "BD71D360-CEC4-41e8-BB99-178B91277ABD")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class ContentOptions
 
     ''' <summary>This is the CLSID for the SDMClasses.AppSec.HttpContentOption class.</summary>

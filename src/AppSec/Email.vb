@@ -7,7 +7,6 @@ Namespace AppSec
 <Serializable()> _
 <Microsoft.VisualBasic.ComClass("2975287B-31E6-4eb4-BD58-792E009CEE91", "336F4CF0-9A37-4a7f-88B4-35C5A4478DA5", _
     "D58A1944-45B8-47a4-B200-D07FD5C7E5B2")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class Email
     ''' <summary>This is the CLSID for the SDMClasses.AppSec.EmailType.</summary>
     ''' <remarks></remarks>

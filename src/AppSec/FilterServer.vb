@@ -8,7 +8,6 @@ Namespace AppSec
 <Serializable()> _
 <Microsoft.VisualBasic.ComClass("DB00629E-068C-4ce1-B2B5-06711310E893", "A9F0AD85-12A8-4bdf-9DE9-EA7645CDB354", _
     "C63C53FA-46F8-4421-A2F7-2CFA43D9FB3F")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class FilterServer
 #Region "SDMClasses.AppSec.FilterServer Fields/Properties - - - - - - - - - - - - - - - - - - - - - - - - Start"
     ''' <summary>This is the CLSID for the SDMClasses.AppSec.FilterServer class.</summary>

@@ -5,7 +5,6 @@ Namespace AppSec
 
 
 <Serializable()>
-<ClassInterface(ClassInterfaceType.None)> _
 <ComClass(PeerToPeer.classId, PeerToPeer.interfaceId, PeerToPeer.eventId)> _
 Public Class PeerToPeer
     ' These  GUIDs provide the COM identity for this class 

@@ -6,7 +6,6 @@ Namespace AppSec
 <Serializable()> _
 <Microsoft.VisualBasic.ComClass("882DADA5-B9C4-4949-BBBF-806FA850782C", "8BFD9D09-4FAD-41b3-BF25-98DE15532377", _
     "FD458133-6D72-400a-88DC-4A0C71902788")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class clsSetContentLength
     ''' <summary>This is the CLSID for the SDMClasses.AppSec.clsSetContentLength class.</summary>
     ''' <remarks></remarks>

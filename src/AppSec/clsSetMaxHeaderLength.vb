@@ -7,7 +7,6 @@ Namespace AppSec
 <Serializable()> _
 <Microsoft.VisualBasic.ComClass("00751E2B-5F09-4010-A491-C9344101CD5B", "260081DB-4F2B-4f47-A5A8-CE320BA0EFCF", _
     "F14E7DA4-D7F7-4cd9-897D-D39B8F476E30")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class clsSetMaxHeaderLength
     ''' <summary>This is the CLSID for the SDMClasses.AppSec.clsSetMaxHeaderLength class.</summary>
     ''' <remarks></remarks>

@@ -7,7 +7,6 @@ Namespace AppSec
 <Serializable()> _
 <Microsoft.VisualBasic.ComClass("3F755CBB-778A-4288-B53B-81B4DF3FA702", "F1076E9B-6705-40f6-9626-11C5E17446C3", _
     "94329F94-2A24-458c-9E23-AF1E1A03A730")> _
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> _
 Public Class clsVerifyContentType
     ''' <summary>This is the CLSID for the SDMClasses.AppSec.clsVerifyContentType class.</summary>
     ''' <remarks></remarks>

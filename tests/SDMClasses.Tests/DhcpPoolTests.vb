@@ -1,0 +1,26 @@
+Imports Xunit
+
+Public Class DhcpPoolTests
+
+    Private Shared Function NewPool() As DhcpPool
+        Dim pool As New DhcpPool
+        pool.Name = "LAN"
+        pool.PoolNetwork = "10.0.0.0"
+        pool.PoolMask = "255.255.255.0"
+        pool.StartingIP = "10.0.0.10"
+        pool.EndingIP = "10.0.0.200"
+        pool.DefaultRouter = "10.0.0.1"
+        pool.LeaseExpiration = New TimeSpan(1, 0, 30, 0)
+        Return pool
+    End Function
+
+    <Fact>
+    Public Sub GetCommandsWritesThePoolAndTheExcludedRanges()
+        Dim commands As ArrayList = NewPool().GetCommands(New List(Of DhcpPool) From {NewPool()}, New List(Of DhcpPool))
+
+        Assert.Equal(New String() {"ip dhcp pool LAN", " network 10.0.0.0 255.255.255.0", " default-router 10.0.0.1", " lease 1 0 30", " exit",
+                                   "ip dhcp excluded-address 10.0.0.1 10.0.0.9", "ip dhcp excluded-address 10.0.0.201 10.0.0.254"},
+                     commands.Cast(Of String)().ToArray())
+    End Sub
+
+End Class
