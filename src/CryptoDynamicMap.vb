@@ -97,14 +97,46 @@ Public Class CryptoDynamicMap
 		ClientConfiguration = sO.ClientConfiguration
 	End Sub
 
+	''' <summary>
+	''' Every new map first, then one removal for each old map whose Name is absent from newList.
+	''' </summary>
 	Public Function GetCommands(ByVal newList As List(Of CryptoDynamicMap), ByVal oldList As List(Of CryptoDynamicMap)) As ArrayList Implements ICommandBuilder(Of CryptoDynamicMap).GetCommands
-		Throw New NotImplementedException("This method is not yet implemented.")
+		Dim commandList As New ArrayList
+		For Each thisMap As CryptoDynamicMap In newList
+			commandList.AddRange(thisMap.GetCommands(thisMap, oldList))
+		Next
+		For Each thisMap As CryptoDynamicMap In oldList
+			If thisMap.Exists(newList) < 0 Then
+				' Item 0 of the block is its "crypto dynamic-map <name> <sequence>" line.
+				commandList.Add("no " & thisMap.GetCommands(thisMap).Item(0).ToString)
+			End If
+		Next
+		Return commandList
 	End Function
 	Public Function GetCommands(ByVal thisItem As CryptoDynamicMap) As ArrayList Implements ICommandBuilder(Of CryptoDynamicMap).GetCommands
-		Throw New NotImplementedException("This method is not yet implemented.")
+		Return GetCommands(thisItem, New List(Of CryptoDynamicMap))
 	End Function
+	''' <summary>
+	''' Nothing when the map of the same Name in thisList is equal by value; otherwise the whole
+	''' block, built from thisItem.
+	''' </summary>
 	Public Function GetCommands(ByVal thisItem As CryptoDynamicMap, ByVal thisList As List(Of CryptoDynamicMap)) As ArrayList Implements ICommandBuilder(Of CryptoDynamicMap).GetCommands
-		Throw New NotImplementedException("This method is not yet implemented.")
+		Dim commandList As New ArrayList
+		Dim index As Integer = thisItem.Exists(thisList)
+		If index >= 0 AndAlso thisList.Item(index).ValueEquals(thisItem) Then Return commandList
+
+		With thisItem.DynamicMapName
+			commandList.Add("crypto dynamic-map " & .Name & " " & thisItem.Sequence)
+			commandList.Add(" set transform-set " & .TransformSet.Name)
+			If .SecAssocLifetimeSeconds > 0 Then commandList.Add(" set security-association lifetime seconds " & .SecAssocLifetimeSeconds)
+			If .SecAssocLifetimeKB > 0 Then commandList.Add(" set security-association lifetime kilobytes " & .SecAssocLifetimeKB)
+			If .ReverseRoute Then commandList.Add(" reverse-route")
+			commandList.Add(" exit")
+		End With
+		If Not String.IsNullOrEmpty(thisItem.IsakmpAuth) Then commandList.Add("crypto map " & thisItem.Name & " isakmp authorization list " & thisItem.IsakmpAuth)
+		If Not String.IsNullOrEmpty(thisItem.ClientConfiguration) Then commandList.Add("crypto map " & thisItem.Name & " client configuration address " & thisItem.ClientConfiguration)
+		commandList.Add("crypto map " & thisItem.Name & " " & thisItem.Sequence & " ipsec-isakmp dynamic " & thisItem.DynamicMapName.Name)
+		Return commandList
 	End Function
 	Public Shadows Function Clone() As Object Implements ICloneable.Clone
 		Dim returnVal As New CryptoDynamicMap
@@ -120,8 +152,16 @@ Public Class CryptoDynamicMap
 		Return returnVal
 	End Function
 
+	''' <summary>
+	''' Returns the index of the first map with the same Name, or -1 for Nothing, an empty list or
+	''' no match.
+	''' </summary>
 	Public Function Exists(ByVal thisList As List(Of CryptoDynamicMap)) As Integer Implements ICommandBuilder(Of CryptoDynamicMap).Exists
-		Throw New NotSupportedException("Not yet implemented in this class.")
+		If thisList Is Nothing Then Return -1
+		For index As Integer = 0 To thisList.Count - 1
+			If Name = thisList.Item(index).Name Then Return index
+		Next
+		Return -1
 	End Function
 #End Region
 #Region "Shared Methods"

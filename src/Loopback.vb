@@ -20,6 +20,16 @@ Public Class Loopback
 #End Region
 #Region "Methods"
     Public Function ValueEquals(ByVal obj As IInterfaceType) As Boolean Implements IInterfaceType.ValueEquals
+
+        If obj Is Nothing Then Return False
+
+        ' Every Loopback returns the same TypeName, so any two Loopback instances compare equal.
+        If TypeOf (obj) Is Loopback Then
+            If TypeName.Equals(obj.TypeName) Then
+                Return True
+            End If
+        End If
+        Return False
     End Function
 #End Region
 End Class

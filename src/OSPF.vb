@@ -171,9 +171,16 @@ Public Class OSPF
     End Function
 
     ''' <summary>
-    ''' Always an empty list.
+    ''' Describes the process for the GRE wizard in the form RIP's summary takes.
     ''' </summary>
     Public Function GetSummaryForGRE() As System.Collections.Generic.List(Of String) Implements IRoutingProtocol.GetSummaryForGRE
-        Return New List(Of String)
+        Dim returnData As New List(Of String)
+        returnData.Add("Routing Protocol: OSPF")
+        returnData.Add("                Process ID: " & Me.ProcessID)
+        returnData.Add("Private networks advertised:")
+        For Each net As Network In Me.Networks
+            returnData.Add("                " & net.IPAddress.IP)
+        Next
+        Return returnData
     End Function
 End Class

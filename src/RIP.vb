@@ -68,7 +68,15 @@ Imports System.Collections.Generic
 #Region "Public Sub Function implementations"
 
 
+    ''' <summary>
+    ''' Returns the index of the first entry that this one ValueEquals (by ProtocolName), or -1 for
+    ''' a Nothing or empty list or no match.
+    ''' </summary>
     Public Function Exists(ByVal thisList As List(Of RIP)) As Integer Implements ICommandBuilder(Of RIP).Exists
+        If thisList Is Nothing Then Return -1
+        For index As Integer = 0 To thisList.Count - 1
+            If Me.ValueEquals(thisList(index)) Then Return index
+        Next
         Return -1
     End Function
     ''' <summary>

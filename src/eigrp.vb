@@ -155,10 +155,17 @@ Public Class EIGRP
     End Function
 
     ''' <summary>
-    ''' Always returns an empty list.
+    ''' Describes the process for the GRE wizard in the form RIP's summary takes.
     ''' </summary>
     Public Function GetSummaryForGRE() As List(Of String) Implements IRoutingProtocol.GetSummaryForGRE
-        Return New List(Of String)
+        Dim returnData As New List(Of String)
+        returnData.Add("Routing Protocol: EIGRP")
+        returnData.Add("                Process ID: " & Me.ProcessID)
+        returnData.Add("Private networks advertised:")
+        For Each net As Network In Me.Networks
+            returnData.Add("                " & net.IPAddress.IP)
+        Next
+        Return returnData
     End Function
 
     Public Property ProtocolName() As String Implements IRoutingProtocol.ProtocolName
