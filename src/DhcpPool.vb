@@ -308,8 +308,7 @@ Partial Public Class DhcpPool
         If Not String.IsNullOrEmpty(DomainName) Then tCommands.Add(" domain-name " & DomainName)
         If Not String.IsNullOrEmpty(DnsServer1) Or Not String.IsNullOrEmpty(DnsServer2) Then
             If Not String.IsNullOrEmpty(DnsServer1) Then
-                tCommands.Add(" dns-server " & DnsServer1)
-                If Not String.IsNullOrEmpty(DnsServer2) Then tCommands.Add(" " & DnsServer2)
+                tCommands.Add(" dns-server " & DnsServer1 & If(String.IsNullOrEmpty(DnsServer2), "", " " & DnsServer2))
             Else
                 tCommands.Add(" dns-server " & DnsServer2)
             End If
@@ -317,8 +316,7 @@ Partial Public Class DhcpPool
         If Not String.IsNullOrEmpty(DefaultRouter) Then tCommands.Add(" default-router " & DefaultRouter)
         If Not String.IsNullOrEmpty(WinsServer1) Or Not String.IsNullOrEmpty(WinsServer2) Then
             If Not String.IsNullOrEmpty(WinsServer1) Then
-                tCommands.Add(" netbios-name-server " & WinsServer1)
-                If Not String.IsNullOrEmpty(WinsServer2) Then tCommands.Add(" " & WinsServer2)
+                tCommands.Add(" netbios-name-server " & WinsServer1 & If(String.IsNullOrEmpty(WinsServer2), "", " " & WinsServer2))
             Else
                 tCommands.Add(" netbios-name-server " & WinsServer2)
             End If

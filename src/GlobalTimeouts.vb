@@ -192,9 +192,9 @@ Public Class GlobalTimeouts
 
         If Me.GlobalAlert <> obj.GlobalAlert Then
             If (Me.GlobalAlert) Then
-                ret.Add("ip inspect alert-off")
-            Else
                 ret.Add("no ip inspect alert-off")
+            Else
+                ret.Add("ip inspect alert-off")
             End If
         End If
 

@@ -77,8 +77,9 @@
     ''' <returns>A string containing Cisco commands</returns>
     ''' <remarks></remarks>
     Public Function GetCommands(ByVal thisKey As IKEKey, ByVal thisList As List(Of IKEKey)) As ArrayList Implements ICommandBuilder(Of IKEKey).GetCommands
-        ' Returns at most one line: nothing when an entry with the same address has the same
-        ' key, and otherwise a single line.
+        ' Returns nothing when an entry with the same address has the same key, the removal of
+        ' the old key and then the line that sets the new one when only the key differs, and
+        ' otherwise the single line that sets the key.
         Dim pos As Integer
         Dim oldKey As IKEKey
         ' create a channel to store a response
@@ -91,10 +92,11 @@
             'If the existing key doesn't match add 'no ' + existing key to the command list.
             If Not oldKey.ValueEquals(thisKey) Then
                 ' The entry was matched on IPAddress, so reaching here means only Key differs.
-                ' The line is built from thisKey's key text, not oldKey's.
-                GetCommands.Add("no crypto isakmp key [Key]" + thisKey.Key + _
+                ' The removal names oldKey's key text; the new key is then set.
+                GetCommands.Add("no crypto isakmp key [Key]" + oldKey.Key + _
                                 "[/Key] address " + _
                                 thisKey.IPAddress)
+                GetCommands.Add("crypto isakmp key [Key]" + thisKey.Key + "[/Key] address " + thisKey.IPAddress)
             End If
         Else ' Create the needed commands.
             GetCommands.Add("crypto isakmp key [Key]" + thisKey.Key + "[/Key] address " + thisKey.IPAddress)

@@ -121,7 +121,7 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
             Dim oldIKEPol As IKEPolicy = thisList.Item(thisIndex)
             ' Only fields that differ are emitted between the header and " exit". PolicyType is
             ' never written as a command.
-            If oldIKEPol.Equals(thisIKEpolicy) = False Then
+            If oldIKEPol.ValueEquals(thisIKEpolicy) = False Then
                 cmds.Add("crypto isakmp policy " & thisIKEpolicy.PriorityObj.ToString())
                 If oldIKEPol.Authentication <> thisIKEpolicy.Authentication Then
                     ' Underscores become hyphens, so "rsa_sig" is sent as "rsa-sig".

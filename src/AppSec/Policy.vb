@@ -201,10 +201,9 @@ Public Class Policy
         Next
 
 
-        ' returnList is created at the top of this method, so this block always runs. The http
-        ' port-misuse lines, the policy exits and the https and dns inspect rules are emitted even
-        ' when no IM protocol is checked.
-        If (Not returnList Is Nothing) Then
+        ' This block belongs to the appfw policy opened by the header above, so it runs only when
+        ' that header was written, that is when an IM protocol is checked.
+        If (returnList.Count > 0) Then
             returnList.Add(" application http")
             ' This line is fixed. It always resets and alarms, whatever the IM settings are.
             returnList.Add("  port-misuse im action reset alarm")
@@ -581,6 +580,9 @@ Public Class Policy
             Return False
         End If
         If Not Application.UnorderedEquals(ApplicationsAndProtocols.Voice(), obj.ApplicationsAndProtocols.Voice()) Then
+            Return False
+        End If
+        If Not Application.UnorderedEquals(ApplicationsAndProtocols.Wireless(), obj.ApplicationsAndProtocols.Wireless()) Then
             Return False
         End If
         If Not Application.UnorderedEquals(ContentOptions.HttpContentOption(), obj.ContentOptions.HttpContentOption()) Then

@@ -12,7 +12,7 @@ Namespace EqualityComparers
             ' The both-Nothing case already returned True above, so only a single Nothing side
             ' reaches this check.
             If x Is Nothing AndAlso y IsNot Nothing OrElse y Is Nothing AndAlso x IsNot Nothing Then Return False
-            If Not x.Protocol.Equals(y.Protocol) OrElse Not x.DestinationAddress.Equals(y.DestinationAddress) OrElse Not x.SourceAddress.Equals(y.SourceAddress) OrElse Not x.InputInterface.Equals(y.InputInterface) OrElse Not x.FullCommand.Equals(y.FullCommand) OrElse Not x.ClassMap.ValueEquals(y.ClassMap) OrElse Not x.AccessList.ValueEquals(y.AccessList) Then
+            If Not String.Equals(x.Protocol, y.Protocol) OrElse Not String.Equals(x.DestinationAddress, y.DestinationAddress) OrElse Not String.Equals(x.SourceAddress, y.SourceAddress) OrElse Not String.Equals(x.InputInterface, y.InputInterface) OrElse Not String.Equals(x.FullCommand, y.FullCommand) OrElse Not x.ClassMap.ValueEquals(y.ClassMap) OrElse Not x.AccessList.ValueEquals(y.AccessList) Then
                 Return False
             End If
             Return True

@@ -20,9 +20,9 @@ Namespace EqualityComparers
 
             ' Class map, queuing, percent, remaining percent and DSCP must all match. The empty
             ' Then branch falls through to Return True, and any mismatch returns False.
-            If x.ClassMap.ValueEquals(y.ClassMap) AndAlso x.Queuing.Equals(y.Queuing) AndAlso
+            If x.ClassMap.ValueEquals(y.ClassMap) AndAlso String.Equals(x.Queuing, y.Queuing) AndAlso
                       x.Percent.Equals(y.Percent) AndAlso x.RemainingPercent.Equals(y.RemainingPercent) AndAlso
-                      x.DSCP.Equals(y.DSCP) Then
+                      String.Equals(x.DSCP, y.DSCP) Then
             Else
                 Return False
             End If

@@ -622,6 +622,7 @@ Namespace EqualityComparers
             If Not AppSec.Application.UnorderedEquals(x.ApplicationsAndProtocols.Tunneling, y.ApplicationsAndProtocols.Tunneling) Then Return False
             If Not AppSec.Application.UnorderedEquals(x.ApplicationsAndProtocols.UserDefined, y.ApplicationsAndProtocols.UserDefined) Then Return False
             If Not AppSec.Application.UnorderedEquals(x.ApplicationsAndProtocols.Voice, y.ApplicationsAndProtocols.Voice) Then Return False
+            If Not AppSec.Application.UnorderedEquals(x.ApplicationsAndProtocols.Wireless, y.ApplicationsAndProtocols.Wireless) Then Return False
             If Not AppSec.Application.UnorderedEquals(x.ContentOptions.HttpContentOption, y.ContentOptions.HttpContentOption) Then Return False
             If Not AppSec.Application.UnorderedEquals(x.HeaderOptions.HttpHeaderOptionEXT, y.HeaderOptions.HttpHeaderOptionEXT) Then Return False
             If Not AppSec.Application.UnorderedEquals(x.HeaderOptions.HttpHeaderOptionRFC, y.HeaderOptions.HttpHeaderOptionRFC) Then Return False

@@ -23,4 +23,19 @@ Public Class DhcpPoolTests
                      commands.Cast(Of String)().ToArray())
     End Sub
 
+    <Fact>
+    Public Sub SecondDnsAndWinsServersShareTheirCommandLine()
+        Dim pool As DhcpPool = NewPool()
+        pool.DnsServer1 = "10.0.0.5"
+        pool.DnsServer2 = "10.0.0.6"
+        pool.WinsServer1 = "10.0.0.7"
+        pool.WinsServer2 = "10.0.0.8"
+
+        Dim commands As String() = pool.GetCommands(pool).Cast(Of String)().ToArray()
+
+        Assert.Contains(" dns-server 10.0.0.5 10.0.0.6", commands)
+        Assert.Contains(" netbios-name-server 10.0.0.7 10.0.0.8", commands)
+        Assert.DoesNotContain(" 10.0.0.6", commands)
+    End Sub
+
 End Class

@@ -28,6 +28,22 @@ Public Class VpnTests
     End Sub
 
     <Fact>
+    Public Sub UnchangedIkePolicyHeldAsAnotherObjectGivesNoCommands()
+        Dim policy As New IKEPolicy With {.Priority = 10, .Encryption = "aes_256", .Hash = "sha_1", .DHGroup = "group2", .Authentication = "pre_share"}
+
+        Assert.Empty(policy.GetCommands(New List(Of IKEPolicy) From {policy}, New List(Of IKEPolicy) From {CType(policy.Clone(), IKEPolicy)}))
+    End Sub
+
+    <Fact>
+    Public Sub ChangedIkeKeyRemovesTheOldKeyAndSetsTheNewOne()
+        Dim oldKey As New IKEKey With {.IPAddress = "203.0.113.5", .Key = "old"}
+        Dim newKey As New IKEKey With {.IPAddress = "203.0.113.5", .Key = "new"}
+
+        Assert.Equal(New Object() {"no crypto isakmp key [Key]old[/Key] address 203.0.113.5", "crypto isakmp key [Key]new[/Key] address 203.0.113.5"},
+                     newKey.GetCommands(New List(Of IKEKey) From {newKey}, New List(Of IKEKey) From {oldKey}).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub GroupPolicyWithChangedDnsAndMaxUsersGivesTheGroupBlock()
         Dim oldGroup As New GroupPolicy With {.Name = "Sales", .DNS = "10.0.0.5", .MaxConnections = 10}
         Dim newGroup As New GroupPolicy With {.Name = "Sales", .DNS = "10.0.0.6", .MaxConnections = 20}
