@@ -14,4 +14,36 @@ Public Class AccessListTests
                      commands.Cast(Of String)().ToArray())
     End Sub
 
+    <Fact>
+    Public Sub ChangedListIsReplacedAndMissingListRemoved()
+        Dim wanted As New AccessList With {.Number = 101}
+        wanted.ACLLines.Add(New AccessListLine With {.HandlePacket = "permit", .Protocol = "ip", .SourceIP = "any", .DestinationIP = "any"})
+        Dim running As New AccessList With {.Number = 101}
+        Dim unchanged As New AccessList With {.Number = 102}
+
+        Dim commands As ArrayList = wanted.GetCommands(New List(Of AccessList) From {wanted, unchanged},
+                                                       New List(Of AccessList) From {running, CType(unchanged.Clone(), AccessList), New AccessList With {.Number = 110}})
+
+        Assert.Equal(New Object() {"no access-list 101", "access-list 101 permit ip any any", "no access-list 110"}, commands.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NextAclNumberIsTheLowestFreeFromOneHundred()
+        Dim lists As New List(Of AccessList) From {New AccessList With {.Number = 100}, New AccessList With {.Number = 101}, New AccessList With {.Number = 103}}
+
+        Assert.Equal(102, AccessList.GetNextACLNumber(lists))
+        Assert.Throws(Of ArgumentException)(Sub() AccessList.GetNextACLNumber(Nothing))
+    End Sub
+
+    <Fact>
+    Public Sub AddAclLineTakesOnlySerializedLines()
+        Dim acl As New AccessList
+        Dim serializer As New BosonSerialization.Serializer
+
+        acl.AddACLLine(serializer.SerializeObject(New AccessListLine With {.HandlePacket = "permit", .SourceIP = "any"}))
+        acl.AddACLLine(serializer.SerializeObject(New AccessList))
+
+        Assert.Equal("permit", acl.ACLLines.Single().HandlePacket)
+    End Sub
+
 End Class

@@ -24,6 +24,32 @@ Public Class DhcpPoolTests
     End Sub
 
     <Fact>
+    Public Sub UnchangedPoolGivesNothingAndMissingPoolIsRemoved()
+        Dim pool As DhcpPool = NewPool()
+        Dim gone As DhcpPool = NewPool()
+        gone.Name = "OLD"
+
+        Dim commands As ArrayList = pool.GetCommands(New List(Of DhcpPool) From {pool}, New List(Of DhcpPool) From {CType(pool.Clone(), DhcpPool), gone})
+
+        Assert.Equal(New Object() {"no ip dhcp pool OLD"}, commands.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ExcludedRangesUseTheSingleAddressFormAndRejectRangesOutsideTheNetwork()
+        Dim pool As DhcpPool = NewPool()
+        pool.PoolMask = "255.0.255.0"
+        pool.StartingIP = "10.0.0.2"
+        pool.EndingIP = "10.0.0.253"
+
+        Dim commands As String() = pool.GetCommands(pool).Cast(Of String)().ToArray()
+
+        Assert.Equal(" network 10.0.0.0 255.255.255.0", commands(1))
+        Assert.Equal({"ip dhcp excluded-address 10.0.0.1", "ip dhcp excluded-address 10.0.0.254"}, commands.Skip(commands.Length - 2))
+        pool.EndingIP = "10.0.1.5"
+        Assert.Throws(Of Exception)(Sub() pool.GetCommands(pool))
+    End Sub
+
+    <Fact>
     Public Sub SecondDnsAndWinsServersShareTheirCommandLine()
         Dim pool As DhcpPool = NewPool()
         pool.DnsServer1 = "10.0.0.5"
