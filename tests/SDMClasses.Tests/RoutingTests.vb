@@ -62,12 +62,15 @@ Public Class RoutingTests
     End Sub
 
     <Fact>
-    Public Sub OspfAndEigrpDescribeThemselvesForTheGreWizard()
+    Public Sub RoutingProtocolsDescribeThemselvesForTheGreWizard()
+        Dim rip As New RIP With {.Version = 1}
+        rip.Networks.Add(NewNetwork("192.168.0.0"))
         Dim ospf As New OSPF With {.ProcessID = 1}
         ospf.Networks.Add(NewNetwork("10.0.0.0"))
         Dim eigrp As New EIGRP With {.ProcessID = 100}
         eigrp.Networks.Add(NewNetwork("172.16.0.0"))
 
+        Assert.Equal({"Routing Protocol: RIP", "                RIP Version: Default", "Private networks advertised:", "                192.168.0.0"}, rip.GetSummaryForGRE())
         Assert.Equal({"Routing Protocol: OSPF", "                Process ID: 1", "Private networks advertised:", "                10.0.0.0"}, ospf.GetSummaryForGRE())
         Assert.Equal({"Routing Protocol: EIGRP", "                Process ID: 100", "Private networks advertised:", "                172.16.0.0"}, eigrp.GetSummaryForGRE())
     End Sub
