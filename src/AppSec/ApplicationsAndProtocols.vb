@@ -4,7 +4,8 @@ Namespace AppSec
 ''' <summary>
 ''' Holds the catalogue of predefined applications and protocols, one list per category, plus a
 ''' UserDefined list that only callers fill. ComClass exposes the class to COM under the three GUIDs
-''' declared below, which give it its GUID and class interface. Serializable lets the whole object, lists included, go through runtime serialization,
+''' declared below, which give it its GUID and class interface. Serializable lets the whole
+''' object, lists included, go through runtime serialization,
 ''' which also requires every Application held in the lists to be serializable.
 ''' </summary>
 <Serializable(), ComClass(ApplicationsAndProtocols.classId, ApplicationsAndProtocols.interfaceId, ApplicationsAndProtocols.eventId)> _
