@@ -77,6 +77,8 @@ Namespace AppSec
             Else
                 Me.m_isSorted = False
             End If
+            ' Tells bound grids that the items were reordered.
+            Me.OnListChanged(New ListChangedEventArgs(ListChangedType.Reset, -1))
         End Sub
 
         Private Function nameAscendingSort(ByVal obj1 As Application, _

@@ -446,11 +446,14 @@ Public Class Policy
         Application.CopyApps(Email.Protocols, PolicyToCopy.Email.Protocols())
         Application.CopyApps(IM.Protocols, PolicyToCopy.IM.Protocols())
         Application.CopyApps(P2P.Protocols, PolicyToCopy.P2P.Protocols())
-        Http = PolicyToCopy.Http
-        UrlFiltering = PolicyToCopy.UrlFiltering
-        UrlFilterServers = PolicyToCopy.UrlFilterServers
-        HeaderOptions = PolicyToCopy.HeaderOptions
-        ContentOptions = PolicyToCopy.ContentOptions
+        ' The other sections are copied through a serializer round trip, so the two policies share
+        ' no objects.
+        Dim thisSerializer As New BosonSerialization.Serializer
+        Http = thisSerializer.DeserializeObject(thisSerializer.SerializeObject(PolicyToCopy.Http))
+        UrlFiltering = thisSerializer.DeserializeObject(thisSerializer.SerializeObject(PolicyToCopy.UrlFiltering))
+        UrlFilterServers = thisSerializer.DeserializeObject(thisSerializer.SerializeObject(PolicyToCopy.UrlFilterServers))
+        HeaderOptions = thisSerializer.DeserializeObject(thisSerializer.SerializeObject(PolicyToCopy.HeaderOptions))
+        ContentOptions = thisSerializer.DeserializeObject(thisSerializer.SerializeObject(PolicyToCopy.ContentOptions))
     End Sub
 
     ''' Compares two objects' values for equality

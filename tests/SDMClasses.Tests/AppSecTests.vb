@@ -64,9 +64,12 @@ Public Class AppSecTests
         policy.IM.Protocols(1).IsChecked = True
 
         Dim checkedApps As ApplicationBindingList = policy.getCheckedApplications()
+        Dim resets As Integer = 0
+        AddHandler checkedApps.ListChanged, Sub(sender, e) resets += If(e.ListChangedType = ListChangedType.Reset, 1, 0)
         CType(checkedApps, IBindingList).ApplySort(TypeDescriptor.GetProperties(GetType(Application))("Name"), ListSortDirection.Ascending)
 
         Assert.Equal({"Application Security", "imap", "smtp"}, checkedApps.Select(Function(app) app.Name))
+        Assert.Equal(1, resets)
     End Sub
 
     <Fact>
@@ -100,6 +103,10 @@ Public Class AppSecTests
         copy.CopyPolicy(policy)
 
         Assert.True(copy.ValueEquals(policy))
+        policy.Http.EnableAuditTrail = "on"
+        policy.UrlFilterServers.Servers.Add(New FilterServer With {.Vendor = "websense"})
+        Assert.NotEqual("on", copy.Http.EnableAuditTrail)
+        Assert.Empty(copy.UrlFilterServers.Servers)
     End Sub
 
 End Class
