@@ -268,23 +268,23 @@ Public Class AccessListLine
 
     ''' <summary>
     ''' All eleven fields take part, including Weight and Description, even though neither
-    ''' appears in getFullCommand. A string property set to Nothing makes this throw.
+    ''' appears in getFullCommand. A string property set to Nothing equals only Nothing.
     ''' </summary>
     Public Function ValueEquals(ByVal obj As SDMClasses.AccessListLine) As Boolean
         If obj Is Nothing Then
             Return False
         End If
 
-        If Me.HandlePacket.Equals(obj.HandlePacket) AndAlso _
-        Me.SourceIP.Equals(obj.SourceIP) AndAlso _
-        Me.SourcePort.Equals(obj.SourcePort) AndAlso _
-        Me.SourceWildcard.Equals(obj.SourceWildcard) AndAlso _
-        Me.DestinationIP.Equals(obj.DestinationIP) AndAlso _
-        Me.DestinationPort.Equals(obj.DestinationPort) AndAlso _
-        Me.DestinationWildcard.Equals(obj.DestinationWildcard) AndAlso _
-        Me.Protocol.Equals(obj.Protocol) AndAlso _
+        If String.Equals(Me.HandlePacket, obj.HandlePacket) AndAlso _
+        String.Equals(Me.SourceIP, obj.SourceIP) AndAlso _
+        String.Equals(Me.SourcePort, obj.SourcePort) AndAlso _
+        String.Equals(Me.SourceWildcard, obj.SourceWildcard) AndAlso _
+        String.Equals(Me.DestinationIP, obj.DestinationIP) AndAlso _
+        String.Equals(Me.DestinationPort, obj.DestinationPort) AndAlso _
+        String.Equals(Me.DestinationWildcard, obj.DestinationWildcard) AndAlso _
+        String.Equals(Me.Protocol, obj.Protocol) AndAlso _
         Me.IsLogged.Equals(obj.IsLogged) AndAlso _
-        Me.Description.Equals(obj.Description) AndAlso _
+        String.Equals(Me.Description, obj.Description) AndAlso _
         Me.Weight.Equals(obj.Weight) Then
 
             Return True

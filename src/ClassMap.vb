@@ -180,11 +180,11 @@ ComClass(ClassMap.ClassId, ClassMap.InterfaceId, ClassMap.EventsId)> _
         End If
         ' Match lists are compared as multisets, so the same matches in a different order still
         ' count as equal.
-        If Me.MapName.Equals(obj.MapName) AndAlso _
-            Me.AnyOrAll.Equals(obj.AnyOrAll) AndAlso _
-            Me.TrafficType.Equals(obj.TrafficType) AndAlso _
+        If String.Equals(Me.MapName, obj.MapName) AndAlso _
+            String.Equals(Me.AnyOrAll, obj.AnyOrAll) AndAlso _
+            String.Equals(Me.TrafficType, obj.TrafficType) AndAlso _
              Me.Enabled.Equals(obj.Enabled) AndAlso _
-             Me.Description.Equals(obj.Description) AndAlso _
+             String.Equals(Me.Description, obj.Description) AndAlso _
              ClassMapMatchType.UnorderedEquals(Me.MatchList, obj.MatchList) Then
             Return True
         End If

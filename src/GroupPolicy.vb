@@ -346,15 +346,15 @@
 
 
     ''' <summary>
-    ''' String fields use String.Equals, which is ordinal and case-sensitive. A Nothing field on
-    ''' this instance throws, while a Nothing field only on obj gives False.
+    ''' String fields use String.Equals, which is ordinal and case-sensitive. A Nothing field
+    ''' equals only Nothing.
     ''' </summary>
     Public Function ValueEquals(ByVal obj As GroupPolicy) As Boolean
         If obj Is Nothing Then Return False
-        If Name.Equals(obj.Name) AndAlso _
-            DNS.Equals(obj.DNS) AndAlso _
-             WINS.Equals(obj.WINS) AndAlso _
-              DomainName.Equals(obj.DomainName) Then
+        If String.Equals(Name, obj.Name) AndAlso _
+            String.Equals(DNS, obj.DNS) AndAlso _
+             String.Equals(WINS, obj.WINS) AndAlso _
+              String.Equals(DomainName, obj.DomainName) Then
             If MaxConnections.Equals(obj.MaxConnections) Then
                 If MaxLogins.Equals(obj.MaxLogins) AndAlso _
                     Key.ValueEquals(obj.Key) AndAlso _

@@ -247,10 +247,10 @@ Namespace AppSec
             End If
 
             'Compare all relevant properties for equality instead of comparing references.
-            If Not (Me.Action.Equals(obj.Action) AndAlso Me.Alert.Equals(obj.Alert) AndAlso _
-                  Me.Audit.Equals(obj.Audit) AndAlso Me.Description.Equals(obj.Description) AndAlso _
-                  Me.IsChecked.Equals(obj.IsChecked) AndAlso Me.Name.Equals(obj.Name) AndAlso _
-                  Me.Options.Equals(obj.Options) AndAlso Me.Timeout.Equals(obj.Timeout)) Then
+            If Not (String.Equals(Me.Action, obj.Action) AndAlso String.Equals(Me.Alert, obj.Alert) AndAlso _
+                  String.Equals(Me.Audit, obj.Audit) AndAlso String.Equals(Me.Description, obj.Description) AndAlso _
+                  Me.IsChecked.Equals(obj.IsChecked) AndAlso String.Equals(Me.Name, obj.Name) AndAlso _
+                  String.Equals(Me.Options, obj.Options) AndAlso Me.Timeout.Equals(obj.Timeout)) Then
                 Return False
             Else
                 Return True

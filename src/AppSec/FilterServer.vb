@@ -167,13 +167,13 @@ Public Class FilterServer
             Return False
         End If
 
-        ' Direction, IPAddress and Vendor on this instance must be set before the call, because
-        ' Equals is called on each of them and they start as Nothing.
-        If Not (Me.Direction.Equals(obj.Direction)) Then
+        ' Direction, IPAddress and Vendor start as Nothing, so they go through the Shared
+        ' String.Equals, which takes Nothing on either side.
+        If Not (String.Equals(Me.Direction, obj.Direction)) Then
             Return False
         End If
 
-        If Not (Me.IPAddress.Equals(obj.IPAddress)) Then
+        If Not (String.Equals(Me.IPAddress, obj.IPAddress)) Then
             Return False
         End If
 
@@ -189,7 +189,7 @@ Public Class FilterServer
             Return False
         End If
 
-        If Not (Me.Vendor.Equals(obj.Vendor)) Then
+        If Not (String.Equals(Me.Vendor, obj.Vendor)) Then
             Return False
         End If
 

@@ -17,7 +17,7 @@ Namespace EqualityComparers
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As AccessList) As Integer Implements IEqualityComparer(Of AccessList).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim lineComparer As AccessListLineEqualityComparer
             Dim hash As Integer = 1
             lineComparer = New AccessListLineEqualityComparer()

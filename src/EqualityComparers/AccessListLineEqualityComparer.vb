@@ -12,7 +12,7 @@ Namespace EqualityComparers
             ' The both-Nothing case already returned True above, so this only rejects the case
             ' where exactly one side is Nothing.
             If x Is Nothing AndAlso y IsNot Nothing OrElse y Is Nothing AndAlso x IsNot Nothing Then Return False
-            If Not x.HandlePacket.Equals(y.HandlePacket) OrElse Not x.SourceIP.Equals(y.SourceIP) OrElse Not x.SourcePort.Equals(y.SourcePort) OrElse Not x.SourceWildcard.Equals(y.SourceWildcard) OrElse Not x.DestinationIP.Equals(y.DestinationIP) OrElse Not x.DestinationPort.Equals(y.DestinationPort) OrElse Not x.DestinationWildcard.Equals(y.DestinationWildcard) OrElse Not x.Protocol.Equals(y.Protocol) OrElse Not x.IsLogged.Equals(y.IsLogged) OrElse Not x.Description.Equals(y.Description) OrElse Not x.Weight.Equals(y.Weight) Then
+            If Not String.Equals(x.HandlePacket, y.HandlePacket) OrElse Not String.Equals(x.SourceIP, y.SourceIP) OrElse Not String.Equals(x.SourcePort, y.SourcePort) OrElse Not String.Equals(x.SourceWildcard, y.SourceWildcard) OrElse Not String.Equals(x.DestinationIP, y.DestinationIP) OrElse Not String.Equals(x.DestinationPort, y.DestinationPort) OrElse Not String.Equals(x.DestinationWildcard, y.DestinationWildcard) OrElse Not String.Equals(x.Protocol, y.Protocol) OrElse Not x.IsLogged.Equals(y.IsLogged) OrElse Not String.Equals(x.Description, y.Description) OrElse Not x.Weight.Equals(y.Weight) Then
                 Return False
             End If
             Return True
@@ -23,7 +23,7 @@ Namespace EqualityComparers
         ''' result independent of field order. A Nothing field leaves the hash unchanged.
         ''' </summary>
         Public Overloads Function GetHashCode(ByVal obj As AccessListLine) As Integer Implements IEqualityComparer(Of AccessListLine).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim hash As Integer = 1
             If obj.DestinationIP IsNot Nothing Then hash = hash Xor obj.DestinationIP.GetHashCode()
             If obj.DestinationPort IsNot Nothing Then hash = hash Xor obj.DestinationPort.GetHashCode()
@@ -44,7 +44,7 @@ Namespace EqualityComparers
         ''' h = 1, the same as for an empty list.
         ''' </summary>
         Public Function GetListHashCode(ByVal list As IList(Of AccessListLine)) As Integer
-            If list Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If list Is Nothing Then Return 0
             Dim hash As Integer = 1
             For Each item As AccessListLine In list
                 hash = hash Xor GetHashCode(item)

@@ -10,7 +10,7 @@ Namespace EqualityComparers
         Public Overloads Function Equals(ByVal x As AppSec.Application, ByVal y As AppSec.Application) As Boolean Implements IEqualityComparer(Of AppSec.Application).Equals
             If Object.ReferenceEquals(x, y) Then Return True
             If x Is Nothing OrElse y Is Nothing Then Return False
-            If Not x.Action.Equals(y.Action) OrElse Not x.Alert.Equals(y.Alert) OrElse Not x.Audit.Equals(y.Audit) OrElse Not x.Description.Equals(y.Description) OrElse Not x.IsChecked.Equals(y.IsChecked) OrElse Not x.Name.Equals(y.Name) OrElse Not x.Options.Equals(y.Options) OrElse Not x.Timeout.Equals(y.Timeout) Then
+            If Not String.Equals(x.Action, y.Action) OrElse Not String.Equals(x.Alert, y.Alert) OrElse Not String.Equals(x.Audit, y.Audit) OrElse Not String.Equals(x.Description, y.Description) OrElse Not x.IsChecked.Equals(y.IsChecked) OrElse Not String.Equals(x.Name, y.Name) OrElse Not String.Equals(x.Options, y.Options) OrElse Not x.Timeout.Equals(y.Timeout) Then
                 Return False
             End If
             Return True
@@ -21,7 +21,7 @@ Namespace EqualityComparers
         ''' in.
         ''' </summary>
         Public Overloads Function GetHashCode(ByVal obj As AppSec.Application) As Integer Implements IEqualityComparer(Of AppSec.Application).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim hash As Integer = 1
             If obj.Action IsNot Nothing Then hash = hash Xor obj.Action.GetHashCode()
             If obj.Alert IsNot Nothing Then hash = hash Xor obj.Alert.GetHashCode()
@@ -39,7 +39,7 @@ Namespace EqualityComparers
         ''' a] hashes to 1, the same as an empty list.
         ''' </summary>
         Public Function GetListHashCode(ByVal list As IList(Of AppSec.Application)) As Integer
-            If list Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If list Is Nothing Then Return 0
             Dim hash As Integer = 1
             For Each item As AppSec.Application In list
                 hash = hash Xor GetHashCode(item)

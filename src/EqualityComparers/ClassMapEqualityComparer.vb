@@ -10,7 +10,7 @@ Namespace EqualityComparers
         Public Overloads Function Equals(ByVal x As ClassMap, ByVal y As ClassMap) As Boolean Implements IEqualityComparer(Of ClassMap).Equals
             If Object.ReferenceEquals(x, y) Then Return True
             If x Is Nothing OrElse y Is Nothing Then Return False
-            If Not x.MapName.Equals(y.MapName) OrElse Not x.AnyOrAll.Equals(y.AnyOrAll) OrElse Not x.TrafficType.Equals(y.TrafficType) OrElse Not x.Enabled.Equals(y.Enabled) OrElse Not x.Description.Equals(y.Description) OrElse Not ClassMapMatchType.UnorderedEquals(x.MatchList, y.MatchList) Then
+            If Not String.Equals(x.MapName, y.MapName) OrElse Not String.Equals(x.AnyOrAll, y.AnyOrAll) OrElse Not String.Equals(x.TrafficType, y.TrafficType) OrElse Not x.Enabled.Equals(y.Enabled) OrElse Not String.Equals(x.Description, y.Description) OrElse Not ClassMapMatchType.UnorderedEquals(x.MatchList, y.MatchList) Then
                 Return False
             End If
             Return True
@@ -20,7 +20,7 @@ Namespace EqualityComparers
         ''' AnyOrAll is compared in Equals but left out of the hash. Equal maps still hash equally.
         ''' </summary>
         Public Overloads Function GetHashCode(ByVal obj As ClassMap) As Integer Implements IEqualityComparer(Of ClassMap).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim matchComparer As ClassMapMatchTypeEqualityComparer
             Dim hash As Integer = 1
             matchComparer = New ClassMapMatchTypeEqualityComparer()

@@ -19,7 +19,7 @@ Namespace EqualityComparers
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As ClassMapMatchType) As Integer Implements IEqualityComparer(Of ClassMapMatchType).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim aclComparer As AccessListEqualityComparer
             Dim mapComparer As ClassMapEqualityComparer
             Dim hash As Integer = 1
@@ -40,7 +40,7 @@ Namespace EqualityComparers
         End Function
 
         Public Function GetListHashCode(ByVal list As IList(Of ClassMapMatchType)) As Integer
-            If list Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If list Is Nothing Then Return 0
             Dim hash As Integer = 1
             ' XOR ignores entry order. A pair of equal entries cancels out.
             For Each item As ClassMapMatchType In list

@@ -17,7 +17,7 @@ Namespace EqualityComparers
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As CryptoDynamicMap) As Integer Implements IEqualityComparer(Of CryptoDynamicMap).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim dynamicComparer As DynamicMapEqualityComparer
             Dim hash As Integer = 1
             dynamicComparer = New DynamicMapEqualityComparer()

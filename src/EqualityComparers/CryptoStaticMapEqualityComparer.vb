@@ -17,7 +17,7 @@ Namespace EqualityComparers
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As CryptoStaticMap) As Integer Implements IEqualityComparer(Of CryptoStaticMap).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim aclComparer As AccessListEqualityComparer
             Dim hash As Integer = 1
             Dim ikeComparer As IkePolicyEqualityComparer

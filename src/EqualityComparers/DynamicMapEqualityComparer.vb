@@ -17,7 +17,7 @@ Namespace EqualityComparers
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As DynamicMap) As Integer Implements IEqualityComparer(Of DynamicMap).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim hash As Integer = 1
             Dim transformComparer As New TransformSetEqualityComparer()
             If obj.Name IsNot Nothing Then hash = hash Xor obj.Name.GetHashCode()

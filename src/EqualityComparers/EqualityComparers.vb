@@ -51,7 +51,7 @@ Namespace EqualityComparers
         ''' </summary>
         Public Overloads Function GetHashCode(ByVal obj As AppSec.HTTP) As Integer Implements IEqualityComparer(Of AppSec.HTTP).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             ' Every item starts from the same seed, so the seed only flips the low bit and does
             ' not tell items apart.
@@ -123,7 +123,7 @@ Namespace EqualityComparers
 
         Public Overloads Function GetHashCode(ByVal obj As IKEKey) As Integer Implements IEqualityComparer(Of IKEKey).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
 
@@ -173,7 +173,7 @@ Namespace EqualityComparers
 
         Public Overloads Function GetHashCode(ByVal obj As IKEPolicy) As Integer Implements IEqualityComparer(Of IKEPolicy).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
             Dim TimerComparer As New TimerEqualityComparer
@@ -239,7 +239,7 @@ Namespace EqualityComparers
 
         Public Overloads Function GetHashCode(ByVal obj As IKEProfile) As Integer Implements IEqualityComparer(Of IKEProfile).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
 
@@ -312,7 +312,7 @@ Namespace EqualityComparers
         ''' </summary>
         Public Overloads Function GetHashCode(ByVal obj As InterfaceZ) As Integer Implements IEqualityComparer(Of InterfaceZ).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
             ' A new comparer is created on every call, and no state carries over between calls.
@@ -400,7 +400,7 @@ Namespace EqualityComparers
         ''' </summary>
         Public Overloads Function GetHashCode(ByVal obj As IPAddress) As Integer Implements IEqualityComparer(Of IPAddress).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
 
@@ -458,7 +458,7 @@ Namespace EqualityComparers
         ''' </summary>
         Public Overloads Function GetHashCode(ByVal obj As IPSecProfile) As Integer Implements IEqualityComparer(Of IPSecProfile).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
             Dim IkeProfileComparer As New IkeProfileEqualityComparer
@@ -508,7 +508,7 @@ Namespace EqualityComparers
 
         Public Overloads Function GetHashCode(ByVal obj As LocalPool) As Integer Implements IEqualityComparer(Of LocalPool).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
 
@@ -557,7 +557,7 @@ Namespace EqualityComparers
 
         Public Overloads Function GetHashCode(ByVal obj As Network) As Integer Implements IEqualityComparer(Of Network).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
             Dim IPComparer As New IpAddressEqualityComparer
@@ -645,7 +645,7 @@ Namespace EqualityComparers
 
         Public Overloads Function GetHashCode(ByVal obj As AppSec.Policy) As Integer Implements IEqualityComparer(Of AppSec.Policy).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
             Dim AppComparer As New ApplicationEqualityComparer
@@ -787,7 +787,7 @@ Namespace EqualityComparers
 
         Public Overloads Function GetHashCode(ByVal obj As PolicyMap) As Integer Implements IEqualityComparer(Of PolicyMap).GetHashCode
 
-            If obj Is Nothing Then Return Nothing.GetHashCode
+            If obj Is Nothing Then Return 0
 
             Dim Result As Integer = 1
             Dim SubclassComparer As New PolicyMapSubclassEqualityComparer

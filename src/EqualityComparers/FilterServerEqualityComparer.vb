@@ -12,14 +12,14 @@ Namespace EqualityComparers
             ' Or evaluates both tests. Since each is a plain Nothing check, the result is the same
             ' as with OrElse.
             If x Is Nothing Or y Is Nothing Then Return False
-            If x.Direction.Equals(y.Direction) AndAlso x.IPAddress.Equals(y.IPAddress) AndAlso x.PortNumber.Equals(y.PortNumber) AndAlso x.RetransmissionCount.Equals(y.RetransmissionCount) AndAlso x.RetransmissionTimeout.Equals(y.RetransmissionTimeout) AndAlso x.Vendor.Equals(y.Vendor) Then
+            If String.Equals(x.Direction, y.Direction) AndAlso String.Equals(x.IPAddress, y.IPAddress) AndAlso x.PortNumber.Equals(y.PortNumber) AndAlso x.RetransmissionCount.Equals(y.RetransmissionCount) AndAlso x.RetransmissionTimeout.Equals(y.RetransmissionTimeout) AndAlso String.Equals(x.Vendor, y.Vendor) Then
                 Return True
             End If
             Return False
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As AppSec.FilterServer) As Integer Implements IEqualityComparer(Of AppSec.FilterServer).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim hash As Integer = 1
             ' Reference fields that are Nothing are skipped. Port and retransmission values are
             ' always mixed in.
@@ -37,7 +37,7 @@ Namespace EqualityComparers
         ''' [a, a] hashes to 1.
         ''' </summary>
         Public Function GetListHashCode(ByVal list As IList(Of AppSec.FilterServer)) As Integer
-            If list Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If list Is Nothing Then Return 0
             Dim hash As Integer = 1
             For Each item As AppSec.FilterServer In list
                 hash = hash Xor GetHashCode(item)

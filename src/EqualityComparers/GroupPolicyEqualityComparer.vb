@@ -10,14 +10,14 @@ Namespace EqualityComparers
         Public Overloads Function Equals(ByVal x As GroupPolicy, ByVal y As GroupPolicy) As Boolean Implements IEqualityComparer(Of GroupPolicy).Equals
             If Object.ReferenceEquals(x, y) Then Return True
             If x Is Nothing OrElse y Is Nothing Then Return False
-            If x.Name.Equals(y.Name) AndAlso x.DNS.Equals(y.DNS) AndAlso x.WINS.Equals(y.WINS) AndAlso x.DomainName.Equals(y.DomainName) AndAlso x.MaxConnections.Equals(y.MaxConnections) AndAlso x.MaxLogins.Equals(y.MaxLogins) AndAlso x.Key.ValueEquals(y.Key) AndAlso x.Pool.ValueEquals(y.Pool) AndAlso x.ACL.ValueEquals(y.ACL) Then
+            If String.Equals(x.Name, y.Name) AndAlso String.Equals(x.DNS, y.DNS) AndAlso String.Equals(x.WINS, y.WINS) AndAlso String.Equals(x.DomainName, y.DomainName) AndAlso x.MaxConnections.Equals(y.MaxConnections) AndAlso x.MaxLogins.Equals(y.MaxLogins) AndAlso x.Key.ValueEquals(y.Key) AndAlso x.Pool.ValueEquals(y.Pool) AndAlso x.ACL.ValueEquals(y.ACL) Then
                 Return True
             End If
             Return False
         End Function
 
         Public Overloads Function GetHashCode(ByVal obj As GroupPolicy) As Integer Implements IEqualityComparer(Of GroupPolicy).GetHashCode
-            If obj Is Nothing Then Return CObj(Nothing).GetHashCode()
+            If obj Is Nothing Then Return 0
             Dim aclComparer As AccessListEqualityComparer
             Dim hash As Integer = 1
             Dim keyComparer As IkeKeyEqualityComparer

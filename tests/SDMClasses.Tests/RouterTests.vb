@@ -98,6 +98,22 @@ Public Class RouterTests
     End Sub
 
     <Fact>
+    Public Sub ComparersTakeNothingFieldsAndNothingItems()
+        Dim server As New AppSec.FilterServer With {.Vendor = "websense"}
+        Dim app As New AppSec.Application With {.Name = "smtp"}
+
+        Assert.True(New EqualityComparers.FilterServerEqualityComparer().Equals(server, New AppSec.FilterServer With {.Vendor = "websense"}))
+        Assert.False(server.ValueEquals(New AppSec.FilterServer With {.Vendor = "websense", .IPAddress = "10.0.0.9"}))
+        Assert.False(New EqualityComparers.GroupPolicyEqualityComparer().Equals(New GroupPolicy With {.DNS = Nothing}, New GroupPolicy))
+        Assert.False(New EqualityComparers.AccessListLineEqualityComparer().Equals(New AccessListLine With {.SourcePort = Nothing}, New AccessListLine))
+        Assert.False(New EqualityComparers.ApplicationEqualityComparer().Equals(New AppSec.Application With {.Description = Nothing}, app))
+        Assert.False(New EqualityComparers.ClassMapEqualityComparer().Equals(New ClassMap With {.Description = Nothing}, New ClassMap))
+        Assert.Equal(0, New EqualityComparers.AccessListEqualityComparer().GetHashCode(Nothing))
+        Assert.Equal(New EqualityComparers.ApplicationEqualityComparer().GetListHashCode({app}),
+                     New EqualityComparers.ApplicationEqualityComparer().GetListHashCode({app, Nothing}))
+    End Sub
+
+    <Fact>
     Public Sub CloneIsValueEqualAndIndependent()
         Dim router As New Router
         router.SetHostname("edge")
