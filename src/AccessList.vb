@@ -193,14 +193,14 @@ Public Class AccessList
             .ExtendedName = sO.ExtendedName
             .ACLType = sO.ACLType
             ' Existing line objects in the target are overwritten in place. Extra target lines
-            ' beyond the source count are kept.
+            ' beyond the source count are removed.
             AccessListLine.CopyList(.ACLLines, sO.ACLLines)
         End With
     End Sub
 
     ''' <summary>
-    ''' Overwrites the target entries in place and appends the rest; the target never shrinks.
-    ''' With a target of 3 and a source of 2, the third target entry is left untouched.
+    ''' Overwrites the target entries in place and appends the rest. With a target of 3 and a
+    ''' source of 2, the third target entry is removed.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As System.Collections.Generic.List(Of AccessList), ByRef sourceList As System.Collections.Generic.List(Of AccessList)) As Boolean
         Dim i As Integer
@@ -220,6 +220,8 @@ Public Class AccessList
             End If
         Next
 
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
     ''' <summary>
     ''' Deep copy. Each line is cloned, and unlike Copy it also carries Description and UsedBy.

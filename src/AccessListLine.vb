@@ -165,7 +165,7 @@ Public Class AccessListLine
     End Sub
     ''' <summary>
     ''' Same in-place rule as AccessList.CopyList: target entries are reused and surplus target
-    ''' entries remain.
+    ''' entries are removed.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As System.Collections.Generic.List(Of AccessListLine), ByRef sourceList As System.Collections.Generic.List(Of AccessListLine)) As Boolean
         Dim i As Integer
@@ -185,6 +185,8 @@ Public Class AccessListLine
             End If
         Next
 
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
 
 

@@ -131,8 +131,8 @@ ComClass(ClassMap.ClassId, ClassMap.InterfaceId, ClassMap.EventsId)> _
 
     ''' <summary>
     ''' Copies each source item onto the target item at the same index and appends new maps for the
-    ''' rest. Target items past the source count are left untouched, so a target of 5 copied from a
-    ''' source of 3 still holds 5 items.
+    ''' rest. Target items past the source count are removed, so a target of 5 copied from a
+    ''' source of 3 holds 3 items.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As List(Of ClassMap), ByRef sourceList As List(Of ClassMap)) As Boolean
         ' Go through each item doing a copy operation and if extra items exist, add them
@@ -151,6 +151,8 @@ ComClass(ClassMap.ClassId, ClassMap.InterfaceId, ClassMap.EventsId)> _
             End If
 
         Next
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
 
     ''' <summary>
@@ -305,8 +307,7 @@ Public Class ClassMapMatchType
     End Sub
 
     ''' <summary>
-    ''' Same index-wise copy as ClassMap.CopyList. Target items past the source count remain in
-    ''' place.
+    ''' Same index-wise copy as ClassMap.CopyList. Target items past the source count are removed.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As List(Of ClassMapMatchType), ByRef sourceList As List(Of ClassMapMatchType)) As Boolean
         ' Go through each item doing a copy operation and if extra items exist, add them
@@ -325,6 +326,8 @@ Public Class ClassMapMatchType
             End If
 
         Next
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
 
 

@@ -300,8 +300,9 @@ Public Class CryptoStaticMap
 
     Public Shared Function CopyList(ByRef targetList As List(Of CryptoStaticMap), ByRef sourceList As List(Of CryptoStaticMap)) As Boolean
         Dim counter As Int32
-        ' Target items are reused in place by index, and only source items past the target's count
-        ' are appended as new maps. An empty source clears the target.
+        ' Target items are reused in place by index, source items past the target's count are
+        ' appended as new maps, and target items past the source's count are removed. An empty
+        ' source clears the target.
         Dim targetCount As Int32 = targetList.Count
         If sourceList.Count = 0 Then
             targetList.Clear()
@@ -317,6 +318,8 @@ Public Class CryptoStaticMap
                 End If
             Next
         End If
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
 
     Public Function Clone() As Object Implements System.ICloneable.Clone

@@ -248,7 +248,7 @@
     ''' <summary>
     ''' Entries are matched by index. For example, a target of 2 and a source of 3 means the
     ''' first two are overwritten through Copy and a third is appended. Entries past
-    ''' sourceList.Count are left in place. Both lists must be non-null.
+    ''' sourceList.Count are removed. Both lists must be non-null.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As List(Of GroupPolicy), _
                                     ByVal sourceList As List(Of GroupPolicy)) As Boolean
@@ -269,6 +269,8 @@
                 targetList.Add(targetObj)
             End If
         Next
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
     ''' <summary>  
     ''' A shallow copy is a bitwise copy of an object. A new object is created that has an exact copy of the values in the original object. If any of the fields of the object are reference types, only the reference is copied, therefore the referenced object is shared

@@ -238,7 +238,7 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
             Hash = sO.Hash
             Authentication = sO.Authentication
             DHGroup = sO.DHGroup
-            Lifetime = sO.Lifetime
+            Lifetime = CType(sO.Lifetime.Clone(), Timer)
             PolicyType = sO.PolicyType
         Else
             Throw New ArgumentException("Cannot copy a null value.")
@@ -247,7 +247,7 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
 
     ''' <summary>
     ''' Both lists must be non-Nothing. Entries are overwritten in place up to the target's old
-    ''' count and appended after that. Target entries beyond the source's count are kept.
+    ''' count and appended after that. Target entries beyond the source's count are removed.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As List(Of IKEPolicy), ByRef sourceList As List(Of IKEPolicy)) As Boolean
         Dim thisNI As IKEPolicy
@@ -264,6 +264,8 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
                 targetList.Add(thisNI)
             End If
         Next
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
 
     Public Shared Function UnorderedEquals(listA As IList(Of IKEPolicy), listB As IList(Of IKEPolicy)) As Boolean

@@ -382,11 +382,11 @@ Option Strict On
 
             'Copying properties
             .Number = Number
-            .TypeName = TypeName
-            ' This must come after the TypeName line, because the Type setter overwrites TypeName
-            ' from Type. The IInterfaceType object itself is shared, not duplicated, and a Nothing
-            ' Type makes Clone throw.
+            ' The Type setter overwrites TypeName from Type, so TypeName is copied after it. The
+            ' IInterfaceType object itself is shared, not duplicated, and a Nothing Type makes Clone
+            ' throw.
             .Type = Type
+            .TypeName = TypeName
             ' IPAddress, both access lists and the crypto map are replaced with their own clones,
             ' so edits to them on the copy do not reach this interface.
             .IPAddress = CType(Me.IPAddress.Clone(), IPAddress)

@@ -104,7 +104,7 @@ Public Class Network
     End Sub
     ''' <summary>
     ''' Entries are overwritten position by position, and any extra source entries are appended.
-    ''' Target entries beyond the source count are left in place.
+    ''' Target entries beyond the source count are removed.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As List(Of Network), ByRef sourceList As List(Of Network)) As Boolean
         Dim thisObject As Network
@@ -118,6 +118,8 @@ Public Class Network
                 targetList.Add(thisObject)
             End If
         Next
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
     Public Function Clone() As Network
         Dim CloneObject As New Network

@@ -82,8 +82,8 @@ Imports SDMClasses.EqualityComparers
 
     ''' <summary>
     ''' Overwrites target items position by position and appends new ones for extra source items.
-    ''' Target items past the source count stay as they are. Example: a target of 3 and a source of
-    ''' 2 overwrite the first two and keep the third. A Nothing source element makes Copy throw.
+    ''' Target items past the source count are removed. Example: a target of 3 and a source of
+    ''' 2 overwrite the first two and drop the third. A Nothing source element makes Copy throw.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As Generic.List(Of PolicyMapSubclass), ByRef sourceList As Generic.List(Of PolicyMapSubclass)) As Boolean
         Dim solo As PolicyMapSubclass
@@ -100,6 +100,8 @@ Imports SDMClasses.EqualityComparers
                 targetList.Add(solo)
             End If
         Next
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
 
     ''' <summary>

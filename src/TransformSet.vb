@@ -129,7 +129,7 @@ Public Class TransformSet
     ''' <summary>
     ''' Both lists must be non-null. Target entries are overwritten in place by position, so other
     ''' holders of those objects see the new values. Extra source entries are appended, and target
-    ''' entries beyond the source count are left as they are.
+    ''' entries beyond the source count are removed.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As List(Of TransformSet), ByRef sourceList As List(Of TransformSet)) As Boolean
         Dim targetListCnt As Integer = targetList.Count
@@ -147,6 +147,8 @@ Public Class TransformSet
             End If
         Next
 
+        If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)
+        Return True
     End Function
 
     ''' <summary>

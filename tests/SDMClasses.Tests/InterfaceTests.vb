@@ -38,11 +38,13 @@ Public Class InterfaceTests
         Dim iface As New InterfaceZ With {.Type = New FastEthernet, .Number = "0/0"}
         iface.IPAddress.IP = "10.0.0.1"
         iface.AccessRuleIn.ACLLines.Add(New AccessListLine With {.HandlePacket = "permit", .SourceIP = "any"})
+        iface.TypeName = "GigabitEthernet"
         Dim ifaceClone As InterfaceZ = CType(iface.Clone(), InterfaceZ)
 
         Dim acl As New AccessList With {.Number = 100}
         acl.ACLLines.Add(New AccessListLine With {.HandlePacket = "deny", .Protocol = "ip", .SourceIP = "any", .DestinationIP = "any"})
         Dim aclCopy As New AccessList
+        aclCopy.ACLLines.AddRange({New AccessListLine, New AccessListLine})
         aclCopy.Copy(acl)
 
         Dim map As New CryptoStaticMap With {.Name = "VPN", .Sequence = 10, .Peer = "203.0.113.5"}
@@ -50,11 +52,15 @@ Public Class InterfaceTests
         Dim mapClone As CryptoStaticMap = CType(map.Clone(), CryptoStaticMap)
         Dim mapCopy As New CryptoStaticMap
         mapCopy.Copy(map)
+        Dim maps As New List(Of CryptoStaticMap) From {New CryptoStaticMap With {.Name = "OLD"}, New CryptoStaticMap With {.Name = "OLD", .Sequence = 20}}
+        CryptoStaticMap.CopyList(maps, New List(Of CryptoStaticMap) From {map})
 
         Dim pool As New DhcpPool With {.Name = "LAN", .PoolNetwork = "10.0.0.0", .PoolMask = "255.255.255.0"}
         Dim poolClone As DhcpPool = CType(pool.Clone(), DhcpPool)
 
         Assert.True(ifaceClone.ValueEquals(iface))
+        Assert.Equal("GigabitEthernet0/0", ifaceClone.Name)
+        Assert.True(map.ValueEquals(maps.Single()))
         Assert.True(aclCopy.ValueEquals(acl))
         Assert.True(mapClone.ValueEquals(map))
         Assert.True(mapCopy.ValueEquals(map))
