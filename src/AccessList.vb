@@ -174,7 +174,7 @@ Public Class AccessList
         For i = 0 To thisACL.ACLLines.Count - 1
             ' Lines whose command text is empty are skipped.
             If Not String.IsNullOrEmpty(thisACL.ACLLines.Item(i).getFullCommand) Then
-                las.Add("access-list " & CStr(Me.Number) & " " & thisACL.ACLLines.Item(i).getFullCommand)
+                las.Add("access-list " & thisACL.Name & " " & thisACL.ACLLines.Item(i).getFullCommand)
             End If
         Next
         Return las

@@ -208,6 +208,7 @@ Public Class AccessListLine
                     s = s & " host " & Me.SourceIP
                 End If
             End If
+            If Not String.IsNullOrEmpty(Me.SourcePort) Then s = s & " " & Me.SourcePort
             If IPAddress.TryParse(Me.DestinationWildcard) Then
                 s = s & " " & Me.DestinationIP & " " & Me.DestinationWildcard
             Else
@@ -217,6 +218,7 @@ Public Class AccessListLine
                     s = s & " host " & Me.DestinationIP
                 End If
             End If
+            If Not String.IsNullOrEmpty(Me.DestinationPort) Then s = s & " " & Me.DestinationPort
 
             ' The log keyword always comes last.
             If Me.IsLogged Then

@@ -274,9 +274,9 @@ Partial Public Class DhcpPool
 
         For i = 0 To oldList.Count - 1
             tSrc = oldList.Item(i)
-            If tSrc.Exists(newList) < 0 Then
-                ' tSrc is absent from newList, so this call returns the full block and Item(0) is
-                ' "ip dhcp pool <Name>". The removal therefore reads "no ip dhcp pool <Name>".
+            If tSrc.Exists(newList) < 0 AndAlso Not newList.Exists(Function(p) p.Name = tSrc.Name) Then
+                ' No pool of newList has tSrc's name, so this call returns the full block and Item(0)
+                ' is "ip dhcp pool <Name>". The removal therefore reads "no ip dhcp pool <Name>".
                 tStr = "no " & tSrc.GetCommands(tSrc, newList).Item(0).ToString
                 tCommands.Add(tStr)
             End If
@@ -292,9 +292,8 @@ Partial Public Class DhcpPool
 
 
     ''' <summary>
-    ''' Returns an empty list when an equal pool is already in thisList. Name, PoolNetwork, PoolMask
-    ''' and ImportEnabled are read from thisItem and the other lines from this instance. The list
-    ''' overload passes each pool as both, so all lines come from the same pool.
+    ''' Returns an empty list when an equal pool is already in thisList. Every line is read from
+    ''' thisItem.
     ''' </summary>
     Public Overloads Function GetCommands(ByVal thisItem As DhcpPool, ByVal thisList As List(Of DhcpPool)) As ArrayList Implements ICommandBuilder(Of DhcpPool).GetCommands
         Dim tCommands As New ArrayList
@@ -305,28 +304,28 @@ Partial Public Class DhcpPool
 
         tCommands.Add("ip dhcp pool " & thisItem.Name)
         tCommands.Add(" network " & thisItem.PoolNetwork & " " & thisItem.PoolMask)
-        If Not String.IsNullOrEmpty(DomainName) Then tCommands.Add(" domain-name " & DomainName)
-        If Not String.IsNullOrEmpty(DnsServer1) Or Not String.IsNullOrEmpty(DnsServer2) Then
-            If Not String.IsNullOrEmpty(DnsServer1) Then
-                tCommands.Add(" dns-server " & DnsServer1 & If(String.IsNullOrEmpty(DnsServer2), "", " " & DnsServer2))
+        If Not String.IsNullOrEmpty(thisItem.DomainName) Then tCommands.Add(" domain-name " & thisItem.DomainName)
+        If Not String.IsNullOrEmpty(thisItem.DnsServer1) Or Not String.IsNullOrEmpty(thisItem.DnsServer2) Then
+            If Not String.IsNullOrEmpty(thisItem.DnsServer1) Then
+                tCommands.Add(" dns-server " & thisItem.DnsServer1 & If(String.IsNullOrEmpty(thisItem.DnsServer2), "", " " & thisItem.DnsServer2))
             Else
-                tCommands.Add(" dns-server " & DnsServer2)
+                tCommands.Add(" dns-server " & thisItem.DnsServer2)
             End If
         End If
-        If Not String.IsNullOrEmpty(DefaultRouter) Then tCommands.Add(" default-router " & DefaultRouter)
-        If Not String.IsNullOrEmpty(WinsServer1) Or Not String.IsNullOrEmpty(WinsServer2) Then
-            If Not String.IsNullOrEmpty(WinsServer1) Then
-                tCommands.Add(" netbios-name-server " & WinsServer1 & If(String.IsNullOrEmpty(WinsServer2), "", " " & WinsServer2))
+        If Not String.IsNullOrEmpty(thisItem.DefaultRouter) Then tCommands.Add(" default-router " & thisItem.DefaultRouter)
+        If Not String.IsNullOrEmpty(thisItem.WinsServer1) Or Not String.IsNullOrEmpty(thisItem.WinsServer2) Then
+            If Not String.IsNullOrEmpty(thisItem.WinsServer1) Then
+                tCommands.Add(" netbios-name-server " & thisItem.WinsServer1 & If(String.IsNullOrEmpty(thisItem.WinsServer2), "", " " & thisItem.WinsServer2))
             Else
-                tCommands.Add(" netbios-name-server " & WinsServer2)
+                tCommands.Add(" netbios-name-server " & thisItem.WinsServer2)
             End If
         End If
         If thisItem.ImportEnabled Then tCommands.Add(" import all")
-        tCommands.Add(" " & GetLeaseCommands())
+        tCommands.Add(" " & thisItem.GetLeaseCommands())
         tCommands.Add(" exit")
         ' Exclusions come after " exit" because excluded-address is a global command, not a pool
         ' sub-command.
-        tCommands.AddRange(GetExcludedIPCommands())
+        tCommands.AddRange(thisItem.GetExcludedIPCommands())
 
         Return tCommands
     End Function

@@ -122,8 +122,7 @@ Public Class OSPF
     End Function
 
     ''' <summary>
-    ''' Membership is tested for thisItem, but the commands are built from Me. Every caller here
-    ''' passes the same object for both.
+    ''' Membership is tested for thisItem, and the commands are built from it too.
     ''' </summary>
     Public Function GetCommands(ByVal thisItem As OSPF, ByVal thisList As System.Collections.Generic.List(Of OSPF)) As System.Collections.ArrayList Implements ICommandBuilder(Of OSPF).GetCommands
         Dim Exists As Integer
@@ -131,8 +130,8 @@ Public Class OSPF
         Dim thisNetwork As Network
         Exists = thisItem.Exists(thisList)
         If Exists < 0 Then
-            commandsArray.Add("router ospf " & Me.ProcessID)
-            For Each thisNetwork In Me.Networks
+            commandsArray.Add("router ospf " & thisItem.ProcessID)
+            For Each thisNetwork In thisItem.Networks
                 commandsArray.AddRange(thisNetwork.GetCommands(thisNetwork))
             Next
             commandsArray.Add("exit")

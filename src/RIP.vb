@@ -95,15 +95,15 @@ Imports System.Collections.Generic
         If index < 0 Then
             commands.Add("router rip")
             ' The version is written as its integer, so Version = 2 gives " version 2".
-            commands.Add(" version " & Me.Version.ToString)
-            If Me.AutoSummary = True Then
+            commands.Add(" version " & thisObj.Version.ToString)
+            If thisObj.AutoSummary = True Then
                 commands.Add(" auto-summary")
             Else
                 commands.Add(" no auto-summary")
             End If
 
-            For x = 0 To Networks.Count - 1
-                commands.AddRange(Networks(x).GetCommands(Networks(x)))
+            For x = 0 To thisObj.Networks.Count - 1
+                commands.AddRange(thisObj.Networks(x).GetCommands(thisObj.Networks(x)))
             Next
 
             commands.Add("exit")

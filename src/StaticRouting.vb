@@ -56,9 +56,8 @@ Public Class StaticRouting
     End Sub
 
     ''' <summary>
-    ''' Matching goes through ValueEquals, which compares only ProtocolName. With the default name,
-    ''' the first entry of any non-empty list matches. A null list, an empty list or no match gives
-    ''' -1.
+    ''' Matching goes through ValueEquals, which compares ProtocolName, RouteAll and the address and
+    ''' mask. A null list, an empty list or no match gives -1.
     ''' </summary>
     Public Function Exists(ByVal thisList As List(Of StaticRouting)) As Integer Implements ICommandBuilder(Of StaticRouting).Exists
         If thisList Is Nothing Then Return -1
@@ -66,9 +65,6 @@ Public Class StaticRouting
         Dim X As StaticRouting
         For intFound = 0 To thisList.Count - 1 Step 1
             X = thisList.Item(intFound)
-            'This doesn't support more than two static routing
-            'protocols in one list. It also doesn't care IP changes
-            'to the route.
             If Me.ValueEquals(X) Then Exit For
         Next
         ' When the loop ends without a match, intFound equals Count, and this test turns that into
@@ -81,9 +77,8 @@ Public Class StaticRouting
     End Function
 
     ''' <summary>
-    ''' The match is tested on thisItem, but the command is built from Me, so callers pass the same
-    ''' object for both. A route already in thisList yields no command, so edits to an existing
-    ''' route produce nothing.
+    ''' A route already in thisList yields no command. An edited route is not found there, so it
+    ''' gets its command and the list overload removes the old one.
     ''' </summary>
     Public Overloads Function GetCommands(ByVal thisItem As StaticRouting, ByVal thisList As List(Of StaticRouting)) As ArrayList Implements ICommandBuilder(Of StaticRouting).GetCommands
         Dim intIndex As Integer
@@ -93,14 +88,14 @@ Public Class StaticRouting
         With thisItem
             intIndex = .Exists(thisList)
             If intIndex < 0 Then
-                If Me.RouteAll = False Then
-                    thisCommands.Add("ip route " & Me.IPAddress.IP & " " & Me.IPAddress.SubnetMask & " " & Me.IFace.Name)
+                If .RouteAll = False Then
+                    thisCommands.Add("ip route " & .IPAddress.IP & " " & .IPAddress.SubnetMask & " " & .IFace.Name)
                 Else
                     ' RouteAll emits a default route through the tunnel and a host route to the
                     ' tunnel destination through the tunnel source.
-                    thisCommands.Add("ip route 0.0.0.0 0.0.0.0 " & Me.IFace.Name)
+                    thisCommands.Add("ip route 0.0.0.0 0.0.0.0 " & .IFace.Name)
                     ' IFace.Type must hold a Tunnel when RouteAll is set.
-                    Dim thisTunnel As Tunnel = Me.IFace.Type
+                    Dim thisTunnel As Tunnel = .IFace.Type
                     thisCommands.Add("ip route " & thisTunnel.TunnelDestination.IP & " 255.255.255.255 " & thisTunnel.TunnelSource.Name)
                 End If
             End If
@@ -126,10 +121,11 @@ Public Class StaticRouting
         For intIndex = 0 To oldList.Count - 1 Step 1
             thisSR = oldList.Item(intIndex)
             If thisSR.Exists(newList) < 0 Then
-                ' An old route missing from newList produces its add commands here. Only the first
-                ' line is negated, so with RouteAll only the default route gets "no".
-                thisItem = "no " & thisSR.GetCommands(thisSR, newList).Item(0).ToString
-                thisCommands.Add(thisItem)
+                ' An old route missing from newList produces its add commands here, and each line is
+                ' negated, so with RouteAll both the default route and the host route are removed.
+                For Each thisItem In thisSR.GetCommands(thisSR, newList)
+                    thisCommands.Add("no " & thisItem)
+                Next
             End If
         Next
         Return thisCommands
@@ -161,7 +157,7 @@ Public Class StaticRouting
     Public Overloads Function ValueEquals(ByVal obj As StaticRouting) As Boolean
         If obj Is Nothing Then Return False
 
-        If Me.ProtocolName.Equals(obj.ProtocolName) Then
+        If Me.ProtocolName.Equals(obj.ProtocolName) AndAlso Me.RouteAll = obj.RouteAll AndAlso Me.IPAddress.ValueEquals(obj.IPAddress) Then
             Return True
         End If
 

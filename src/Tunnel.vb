@@ -124,19 +124,18 @@
     End Function
 
     ''' <summary>
-    ''' The match test uses thisItem but the lines describe Me. Callers here pass the same tunnel
-    ''' for both. A match yields an empty list.
+    ''' The match test uses thisItem and the lines describe it too. A match yields an empty list.
     ''' </summary>
     Public Function GetCommands(ByVal thisItem As Tunnel, ByVal thisList As List(Of Tunnel)) As ArrayList Implements SDMClasses.ICommandBuilder(Of Tunnel).GetCommands
         Dim c As New ArrayList
         Dim i As Integer
         i = thisItem.Exists(thisList)
         If i < 0 Then
-            c.Add(" ip mtu " & Me.MTUBytes.ToString())
-            c.Add(" crypto map " & Me.AppliedCryptoMap.Name)
-            c.Add(" tunnel source " & Me.TunnelSource.Name)
-            c.Add(" tunnel destination " & Me.TunnelDestination.IP)
-            If Me.PathMTU Then c.Add(" tunnel path-mtu-discovery")
+            c.Add(" ip mtu " & thisItem.MTUBytes.ToString())
+            c.Add(" crypto map " & thisItem.AppliedCryptoMap.Name)
+            c.Add(" tunnel source " & thisItem.TunnelSource.Name)
+            c.Add(" tunnel destination " & thisItem.TunnelDestination.IP)
+            If thisItem.PathMTU Then c.Add(" tunnel path-mtu-discovery")
         End If
         Return c
 

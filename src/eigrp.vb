@@ -75,8 +75,8 @@ Public Class EIGRP
     End Function
 
     ''' <summary>
-    ''' The existence check uses thisItem, but the lines come from Me; callers in this class pass
-    ''' the instance as both. Output order: router line, auto-summary line, network lines, "exit".
+    ''' The existence check uses thisItem, and the lines come from it too. Output order: router
+    ''' line, auto-summary line, network lines, "exit".
     ''' Sub-commands start with a space. Example: ProcessID 10 with AutoSummary False gives "router
     ''' eigrp 10", " no auto-summary", the network lines, then "exit".
     ''' </summary>
@@ -86,13 +86,13 @@ Public Class EIGRP
         index = thisItem.Exists(thisList)
 
         If index < 0 Then
-            cmdList.Add("router eigrp " + CStr(Me.ProcessID))
-            If Me.AutoSummary = True Then
+            cmdList.Add("router eigrp " + CStr(thisItem.ProcessID))
+            If thisItem.AutoSummary = True Then
                 cmdList.Add(" auto-summary")
             Else
                 cmdList.Add(" no auto-summary")
             End If
-            For Each netItem As Network In Networks
+            For Each netItem As Network In thisItem.Networks
                 cmdList.AddRange(CType(netItem.GetCommands(netItem), ICollection))
             Next
             cmdList.Add("exit")

@@ -7,11 +7,16 @@ Public Class AccessListTests
         Dim acl As New AccessList With {.Number = 101}
         acl.ACLLines.Add(New AccessListLine With {.HandlePacket = "permit", .Protocol = "ip", .SourceIP = "10.0.0.0", .SourceWildcard = "0.0.0.255", .DestinationIP = "any"})
         acl.ACLLines.Add(New AccessListLine With {.HandlePacket = "deny", .Protocol = "tcp", .SourceIP = "10.0.1.5", .DestinationIP = "any", .IsLogged = True})
+        acl.ACLLines.Add(New AccessListLine With {.HandlePacket = "permit", .Protocol = "tcp", .SourceIP = "any", .SourcePort = "gt 1023", .DestinationIP = "10.0.0.5", .DestinationPort = "eq www"})
+        Dim named As New AccessList With {.ExtendedName = "WEB"}
+        named.ACLLines.Add(New AccessListLine With {.HandlePacket = "permit", .Protocol = "ip", .SourceIP = "any", .DestinationIP = "any"})
 
         Dim commands As ArrayList = acl.GetCommands(New List(Of AccessList) From {acl}, New List(Of AccessList))
 
-        Assert.Equal(New String() {"access-list 101 permit ip 10.0.0.0 0.0.0.255 any", "access-list 101 deny tcp host 10.0.1.5 any log"},
+        Assert.Equal(New String() {"access-list 101 permit ip 10.0.0.0 0.0.0.255 any", "access-list 101 deny tcp host 10.0.1.5 any log",
+                                   "access-list 101 permit tcp any gt 1023 host 10.0.0.5 eq www"},
                      commands.Cast(Of String)().ToArray())
+        Assert.Equal(New Object() {"access-list WEB permit ip any any"}, New AccessList().GetCommands(named, New List(Of AccessList)).ToArray())
     End Sub
 
     <Fact>

@@ -32,6 +32,10 @@ Public Class DhcpPoolTests
         Dim commands As ArrayList = pool.GetCommands(New List(Of DhcpPool) From {pool}, New List(Of DhcpPool) From {CType(pool.Clone(), DhcpPool), gone})
 
         Assert.Equal(New Object() {"no ip dhcp pool OLD"}, commands.ToArray())
+        pool.DefaultRouter = "10.0.0.254"
+        Dim changed As String() = pool.GetCommands(New List(Of DhcpPool) From {pool}, New List(Of DhcpPool) From {NewPool()}).Cast(Of String)().ToArray()
+        Assert.Contains(" default-router 10.0.0.254", changed)
+        Assert.DoesNotContain("no ip dhcp pool LAN", changed)
     End Sub
 
     <Fact>

@@ -46,6 +46,12 @@ Public Class RoutingTests
         Assert.Equal(New Object() {"ip route 0.0.0.0 0.0.0.0 Tunnel0", "ip route 203.0.113.5 255.255.255.255 Serial0/0"}, routeAll.GetCommands(routeAll).ToArray())
         Assert.Equal({"Routing Information:", "                Traffic to network 192.168.10.0/255.255.255.0 will be routed through this tunnel."}, route.GetSummaryForGRE())
         Assert.Equal("                All traffic will be routed through this tunnel.", routeAll.GetSummaryForGRE()(1))
+        Dim widened As StaticRouting = route.Clone()
+        widened.IPAddress.SubnetMask = "255.255.0.0"
+        Assert.Equal(New Object() {"ip route 192.168.10.0 255.255.0.0 Serial0/0", "no ip route 192.168.10.0 255.255.255.0 Serial0/0"},
+                     widened.GetCommands(New List(Of StaticRouting) From {widened}, New List(Of StaticRouting) From {route}).ToArray())
+        Assert.Equal(New Object() {"no ip route 0.0.0.0 0.0.0.0 Tunnel0", "no ip route 203.0.113.5 255.255.255.255 Serial0/0"},
+                     route.GetCommands(New List(Of StaticRouting), New List(Of StaticRouting) From {routeAll}).ToArray())
     End Sub
 
     <Fact>
