@@ -10,7 +10,7 @@ Namespace EqualityComparers
         Public Overloads Function Equals(ByVal x As AccessList, ByVal y As AccessList) As Boolean Implements IEqualityComparer(Of AccessList).Equals
             If Object.ReferenceEquals(x, y) Then Return True
             If x Is Nothing OrElse y Is Nothing Then Return False
-            If Not x.Name.Equals(y.Name) OrElse Not x.ACLType.Equals(y.ACLType) OrElse Not x.Description.Equals(y.Description) OrElse Not x.UsedBy.Equals(y.UsedBy) OrElse Not AccessListLine.UnorderedEquals(x.ACLLines, y.ACLLines) Then
+            If Not String.Equals(x.Name, y.Name) OrElse Not String.Equals(x.ACLType, y.ACLType) OrElse Not String.Equals(x.Description, y.Description) OrElse Not String.Equals(x.UsedBy, y.UsedBy) OrElse Not AccessListLine.UnorderedEquals(x.ACLLines, y.ACLLines) Then
                 Return False
             End If
             Return True

@@ -10,7 +10,7 @@ Namespace EqualityComparers
         Public Overloads Function Equals(ByVal x As CryptoDynamicMap, ByVal y As CryptoDynamicMap) As Boolean Implements IEqualityComparer(Of CryptoDynamicMap).Equals
             If Object.ReferenceEquals(x, y) Then Return True
             If x Is Nothing OrElse y Is Nothing Then Return False
-            If Not x.Name.Equals(y.Name) OrElse Not x.Sequence.Equals(y.Sequence) OrElse Not x.IsakmpAuth.Equals(y.IsakmpAuth) OrElse Not x.ClientConfiguration.Equals(y.ClientConfiguration) OrElse Not x.DynamicMapName.ValueEquals(y.DynamicMapName) Then
+            If Not String.Equals(x.Name, y.Name) OrElse Not x.Sequence.Equals(y.Sequence) OrElse Not String.Equals(x.IsakmpAuth, y.IsakmpAuth) OrElse Not String.Equals(x.ClientConfiguration, y.ClientConfiguration) OrElse Not x.DynamicMapName.ValueEquals(y.DynamicMapName) Then
                 Return False
             End If
             Return True

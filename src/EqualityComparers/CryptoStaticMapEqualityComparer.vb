@@ -10,7 +10,7 @@ Namespace EqualityComparers
         Public Overloads Function Equals(ByVal x As CryptoStaticMap, ByVal y As CryptoStaticMap) As Boolean Implements IEqualityComparer(Of CryptoStaticMap).Equals
             If Object.ReferenceEquals(x, y) Then Return True
             If x Is Nothing OrElse y Is Nothing Then Return False
-            If Not x.Name.Equals(y.Name) OrElse Not x.Description.Equals(y.Description) OrElse Not x.Peer.Equals(y.Peer) OrElse Not x.Sequence.Equals(y.Sequence) OrElse Not x.TheInterface.Equals(y.TheInterface) OrElse Not x.Type.Equals(y.Type) OrElse Not x.TransformSet.ValueEquals(y.TransformSet) OrElse Not x.MatchAddress.ValueEquals(y.MatchAddress) OrElse Not x.IKEPolicy.ValueEquals(y.IKEPolicy) Then
+            If Not String.Equals(x.Name, y.Name) OrElse Not String.Equals(x.Description, y.Description) OrElse Not String.Equals(x.Peer, y.Peer) OrElse Not x.Sequence.Equals(y.Sequence) OrElse Not String.Equals(x.TheInterface, y.TheInterface) OrElse Not String.Equals(x.Type, y.Type) OrElse Not x.TransformSet.ValueEquals(y.TransformSet) OrElse Not x.MatchAddress.ValueEquals(y.MatchAddress) OrElse Not x.IKEPolicy.ValueEquals(y.IKEPolicy) Then
                 Return False
             End If
             Return True

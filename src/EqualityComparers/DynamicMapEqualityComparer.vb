@@ -10,7 +10,7 @@ Namespace EqualityComparers
         Public Overloads Function Equals(ByVal x As DynamicMap, ByVal y As DynamicMap) As Boolean Implements IEqualityComparer(Of DynamicMap).Equals
             If Object.ReferenceEquals(x, y) Then Return True
             If x Is Nothing OrElse y Is Nothing Then Return False
-            If x.Name.Equals(y.Name) AndAlso x.TransformSet.ValueEquals(y.TransformSet) AndAlso x.SecAssocLifetimeSeconds.Equals(y.SecAssocLifetimeSeconds) AndAlso x.SecAssocLifetimeKB.Equals(y.SecAssocLifetimeKB) AndAlso x.ReverseRoute.Equals(y.ReverseRoute) Then
+            If String.Equals(x.Name, y.Name) AndAlso x.TransformSet.ValueEquals(y.TransformSet) AndAlso x.SecAssocLifetimeSeconds.Equals(y.SecAssocLifetimeSeconds) AndAlso x.SecAssocLifetimeKB.Equals(y.SecAssocLifetimeKB) AndAlso x.ReverseRoute.Equals(y.ReverseRoute) Then
                 Return True
             End If
             Return False

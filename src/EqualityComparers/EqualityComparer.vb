@@ -74,7 +74,7 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            Return x.ProtocolName.Equals(y.ProtocolName)
+            Return String.Equals(x.ProtocolName, y.ProtocolName)
         End Function
 
         ''' <summary>
@@ -138,13 +138,13 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If x.Name.Equals(y.Name) AndAlso
+            If String.Equals(x.Name, y.Name) AndAlso
                x.DataIntegrity.Equals(y.DataIntegrity) AndAlso
-               x.IntegrityAlgorithm.Equals(y.IntegrityAlgorithm) AndAlso
-               x.EncryptionAlgorithm.Equals(y.EncryptionAlgorithm) AndAlso
+               String.Equals(x.IntegrityAlgorithm, y.IntegrityAlgorithm) AndAlso
+               String.Equals(x.EncryptionAlgorithm, y.EncryptionAlgorithm) AndAlso
                x.DataIntegrityWOEncryption.Equals(y.DataIntegrityWOEncryption) AndAlso
-                 x.AdvancedIntegrityAlgorithm.Equals(y.AdvancedIntegrityAlgorithm) AndAlso
-                   x.Mode.Equals(y.Mode) AndAlso
+                 String.Equals(x.AdvancedIntegrityAlgorithm, y.AdvancedIntegrityAlgorithm) AndAlso
+                   String.Equals(x.Mode, y.Mode) AndAlso
                    x.IPCompression.Equals(y.IPCompression) Then
             Else
                 Return False
@@ -189,7 +189,7 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If x.Action.Equals(y.Action) AndAlso
+            If String.Equals(x.Action, y.Action) AndAlso
                x.IsAlarmed.Equals(y.IsAlarmed) AndAlso
                x.IsChecked.Equals(y.IsChecked) AndAlso
                     x.MatchResponseWithRequest.Equals(y.MatchResponseWithRequest) AndAlso
@@ -227,7 +227,7 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If x.Action.Equals(y.Action) AndAlso
+            If String.Equals(x.Action, y.Action) AndAlso
                   x.IsAlarmed.Equals(y.IsAlarmed) AndAlso
                   x.IsChecked.Equals(y.IsChecked) AndAlso
                   x.MaximumLength.Equals(y.MaximumLength) AndAlso
@@ -266,7 +266,7 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If x.Action.Equals(y.Action) AndAlso
+            If String.Equals(x.Action, y.Action) AndAlso
                   x.IsAlarmed.Equals(y.IsAlarmed) AndAlso
                   x.IsChecked.Equals(y.IsChecked) AndAlso
                   x.RequestHeaderLength.Equals(y.RequestHeaderLength) AndAlso

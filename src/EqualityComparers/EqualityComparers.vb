@@ -13,8 +13,8 @@ Namespace EqualityComparers
 
         ''' <summary>
         ''' The ReferenceEquals test must come before the Nothing test. It is what makes two Nothing
-        ''' arguments equal; after it, a single Nothing argument is unequal. Every field of x is
-        ''' dereferenced directly, so x's reference fields must be set here.
+        ''' arguments equal; after it, a single Nothing argument is unequal. Strings go through
+        ''' String.Equals, but x's EnableHttpInspection_ACL is dereferenced directly and must be set.
         ''' </summary>
         Public Overloads Function Equals(ByVal x As AppSec.HTTP, ByVal y As AppSec.HTTP) As Boolean Implements IEqualityComparer(Of AppSec.HTTP).Equals
 
@@ -22,19 +22,19 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If Not x.DetectNoncompliantTraffic_Action.Equals(y.DetectNoncompliantTraffic_Action) Then Return False
+            If Not String.Equals(x.DetectNoncompliantTraffic_Action, y.DetectNoncompliantTraffic_Action) Then Return False
             If Not x.DetectNoncompliantTraffic_IsAlarmed.Equals(y.DetectNoncompliantTraffic_IsAlarmed) Then Return False
             If Not x.DetectNoncompliantTraffic_IsChecked.Equals(y.DetectNoncompliantTraffic_IsChecked) Then Return False
-            If Not x.DetectTunnelingApps_Action.Equals(y.DetectTunnelingApps_Action) Then Return False
+            If Not String.Equals(x.DetectTunnelingApps_Action, y.DetectTunnelingApps_Action) Then Return False
             If Not x.DetectTunnelingApps_IsAlarmed.Equals(y.DetectTunnelingApps_IsAlarmed) Then Return False
             If Not x.DetectTunnelingApps_IsChecked.Equals(y.DetectTunnelingApps_IsChecked) Then Return False
-            If Not x.EnableAuditTrail.Equals(y.EnableAuditTrail) Then Return False
+            If Not String.Equals(x.EnableAuditTrail, y.EnableAuditTrail) Then Return False
             ' The ACL is compared with ValueEquals but hashed with AccessListEqualityComparer. The
             ' two must treat the same ACLs as equal.
             If Not x.EnableHttpInspection_ACL.ValueEquals(y.EnableHttpInspection_ACL) Then Return False
             If Not x.EnableHttpInspection_IsChecked.Equals(y.EnableHttpInspection_IsChecked) Then Return False
             If Not x.HTTPSInspectionIsChecked.Equals(y.HTTPSInspectionIsChecked) Then Return False
-            If Not x.MaxUriLengthInspection_Action.Equals(y.MaxUriLengthInspection_Action) Then Return False
+            If Not String.Equals(x.MaxUriLengthInspection_Action, y.MaxUriLengthInspection_Action) Then Return False
             If Not x.MaxUriLengthInspection_IsAlarmed.Equals(y.MaxUriLengthInspection_IsAlarmed) Then Return False
             If Not x.MaxUriLengthInspection_IsChecked.Equals(y.MaxUriLengthInspection_IsChecked) Then Return False
             If Not x.MaxUriLengthInspection_MaxLength.Equals(y.MaxUriLengthInspection_MaxLength) Then Return False
@@ -114,8 +114,8 @@ Namespace EqualityComparers
             If x Is Nothing OrElse y Is Nothing Then Return False
 
             ' Both fields of x are dereferenced, so x must have IPAddress and Key set.
-            If Not x.IPAddress.Equals(y.IPAddress) Then Return False
-            If Not x.Key.Equals(y.Key) Then Return False
+            If Not String.Equals(x.IPAddress, y.IPAddress) Then Return False
+            If Not String.Equals(x.Key, y.Key) Then Return False
 
             Return True
 
@@ -158,11 +158,11 @@ Namespace EqualityComparers
             If x Is Nothing OrElse y Is Nothing Then Return False
 
             If Not x.Priority.Equals(y.Priority) Then Return False
-            If Not x.Authentication.Equals(y.Authentication) Then Return False
-            If Not x.DHGroup.Equals(y.DHGroup) Then Return False
-            If Not x.Encryption.Equals(y.Encryption) Then Return False
-            If Not x.Hash.Equals(y.Hash) Then Return False
-            If Not x.PolicyType.Equals(y.PolicyType) Then Return False
+            If Not String.Equals(x.Authentication, y.Authentication) Then Return False
+            If Not String.Equals(x.DHGroup, y.DHGroup) Then Return False
+            If Not String.Equals(x.Encryption, y.Encryption) Then Return False
+            If Not String.Equals(x.Hash, y.Hash) Then Return False
+            If Not String.Equals(x.PolicyType, y.PolicyType) Then Return False
             ' Lifetime is compared with ValueEquals but hashed with TimerEqualityComparer, so
             ' those two must agree.
             If Not x.Lifetime.ValueEquals(y.Lifetime) Then Return False
@@ -224,12 +224,12 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If Not x.Name.Equals(y.Name) Then Return False
-            If Not x.MatchIdentityType.Equals(y.MatchIdentityType) Then Return False
-            If Not x.MatchGroup.Equals(y.MatchGroup) Then Return False
+            If Not String.Equals(x.Name, y.Name) Then Return False
+            If Not String.Equals(x.MatchIdentityType, y.MatchIdentityType) Then Return False
+            If Not String.Equals(x.MatchGroup, y.MatchGroup) Then Return False
             If Not x.VirtualTunnelInterface.Equals(y.VirtualTunnelInterface) Then Return False
-            If Not x.ModeConfiguration.Equals(y.ModeConfiguration) Then Return False
-            If Not x.GroupPolicyAaaAuth.Equals(y.GroupPolicyAaaAuth) Then Return False
+            If Not String.Equals(x.ModeConfiguration, y.ModeConfiguration) Then Return False
+            If Not String.Equals(x.GroupPolicyAaaAuth, y.GroupPolicyAaaAuth) Then Return False
             If Not x.PerUsePolicyFromAaaServer.Equals(y.PerUsePolicyFromAaaServer) Then Return False
             If Not x.DeadPeerDetection.Equals(y.DeadPeerDetection) Then Return False
 
@@ -288,17 +288,17 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If Not x.Name.Equals(y.Name) Then Return False
+            If Not String.Equals(x.Name, y.Name) Then Return False
             If Not x.IsShut.Equals(y.IsShut) Then Return False
             If Not x.IsSet.Equals(y.IsSet) Then Return False
-            If Not x.Description.Equals(y.Description) Then Return False
+            If Not String.Equals(x.Description, y.Description) Then Return False
             If Not x.Type.ValueEquals(y.Type) Then Return False
             If Not x.IPAddress.ValueEquals(y.IPAddress) Then Return False
             If Not x.AccessRuleIn.ValueEquals(y.AccessRuleIn) Then Return False
             If Not x.AccessRuleOut.ValueEquals(y.AccessRuleOut) Then Return False
             If Not x.CryptoMap.ValueEquals(y.CryptoMap) Then Return False
-            If Not x.LineStatus.Equals(y.LineStatus) Then Return False
-            If Not x.ProtocolStatus.Equals(y.ProtocolStatus) Then Return False
+            If Not String.Equals(x.LineStatus, y.LineStatus) Then Return False
+            If Not String.Equals(x.ProtocolStatus, y.ProtocolStatus) Then Return False
             If Not x.AppSecPolicyIn.ValueEquals(y.AppSecPolicyIn) Then Return False
             If Not x.AppSecPolicyOut.ValueEquals(y.AppSecPolicyOut) Then Return False
 
@@ -444,7 +444,7 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If Not x.Name.Equals(y.Name) Then Return False
+            If Not String.Equals(x.Name, y.Name) Then Return False
             If Not x.IKEProfile.ValueEquals(y.IKEProfile) Then Return False
             If Not x.TransformSet.ValueEquals(y.TransformSet) Then Return False
 
@@ -497,10 +497,10 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If Not x.Name.Equals(y.Name) Then Return False
-            If Not x.IPRange.Equals(y.IPRange) Then Return False
+            If Not String.Equals(x.Name, y.Name) Then Return False
+            If Not String.Equals(x.IPRange, y.IPRange) Then Return False
             If Not x.CacheSize.Equals(y.CacheSize) Then Return False
-            If Not x.GroupName.Equals(y.GroupName) Then Return False
+            If Not String.Equals(x.GroupName, y.GroupName) Then Return False
 
             Return True
 
@@ -771,12 +771,12 @@ Namespace EqualityComparers
 
             If x Is Nothing OrElse y Is Nothing Then Return False
 
-            If Not x.PolicyName.Equals(y.PolicyName) Then Return False
-            If Not x.InterfaceName.Equals(y.InterfaceName) Then Return False
+            If Not String.Equals(x.PolicyName, y.PolicyName) Then Return False
+            If Not String.Equals(x.InterfaceName, y.InterfaceName) Then Return False
             ' IPAddress here is compared with Equals and hashed with its own GetHashCode, not the
             ' IpAddressEqualityComparer. Those two members of its type must agree.
-            If Not x.IPAddress.Equals(y.IPAddress) Then Return False
-            If Not x.PolicyType.Equals(y.PolicyType) Then Return False
+            If Not String.Equals(x.IPAddress, y.IPAddress) Then Return False
+            If Not String.Equals(x.PolicyType, y.PolicyType) Then Return False
             ' ClassMapList is compared without regard to order. SubclassComparer.GetListHashCode
             ' must likewise be order-free to keep equal maps on equal hashes.
             If Not PolicyMapSubclass.UnorderedEquals(x.ClassMapList, y.ClassMapList) Then Return False
