@@ -106,7 +106,7 @@ Public Class RouterTests
         Assert.False(server.ValueEquals(New AppSec.FilterServer With {.Vendor = "websense", .IPAddress = "10.0.0.9"}))
         Assert.False(New EqualityComparers.GroupPolicyEqualityComparer().Equals(New GroupPolicy With {.DNS = Nothing}, New GroupPolicy))
         Assert.False(New EqualityComparers.AccessListLineEqualityComparer().Equals(New AccessListLine With {.SourcePort = Nothing}, New AccessListLine))
-        Assert.False(New EqualityComparers.ApplicationEqualityComparer().Equals(New AppSec.Application With {.Description = Nothing}, app))
+        Assert.False(New EqualityComparers.ApplicationEqualityComparer().Equals(New AppSec.Application With {.Description = Nothing}, New AppSec.Application))
         Assert.False(New EqualityComparers.ClassMapEqualityComparer().Equals(New ClassMap With {.Description = Nothing}, New ClassMap))
         Assert.Equal(0, New EqualityComparers.AccessListEqualityComparer().GetHashCode(Nothing))
         Assert.Equal(New EqualityComparers.ApplicationEqualityComparer().GetListHashCode({app}),
