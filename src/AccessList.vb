@@ -211,11 +211,11 @@ Public Class AccessList
 
         For i = 0 To sourceList.Count - 1
             If i < count_alread Then
-                toMe = DirectCast(targetList.Item(i), AccessList)
-                toMe.Copy(DirectCast(sourceList.Item(i), AccessList))
+                toMe = targetList.Item(i)
+                toMe.Copy(sourceList.Item(i))
             Else
                 toMe = New AccessList
-                toMe.Copy(DirectCast(sourceList.Item(i), AccessList))
+                toMe.Copy(sourceList.Item(i))
                 targetList.Add(toMe)
             End If
         Next

@@ -176,11 +176,11 @@ Public Class AccessListLine
 
         For i = 0 To sourceList.Count - 1
             If i < count_alread Then
-                toMe = DirectCast(targetList.Item(i), AccessListLine)
-                toMe.Copy(DirectCast(sourceList.Item(i), AccessListLine))
+                toMe = targetList.Item(i)
+                toMe.Copy(sourceList.Item(i))
             Else
                 toMe = New AccessListLine
-                toMe.Copy(DirectCast(sourceList.Item(i), AccessListLine))
+                toMe.Copy(sourceList.Item(i))
                 targetList.Add(toMe)
             End If
         Next

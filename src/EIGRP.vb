@@ -47,13 +47,13 @@ Public Class EIGRP
         Dim thisObject As New EIGRP
 
         For index = 0 To newList.Count - 1
-            thisObject = CType(newList.Item(index), EIGRP)
+            thisObject = newList.Item(index)
             ' This returns an empty list when the ProcessID is already in oldList.
-            cmdList.AddRange(CType(thisObject.GetCommands(thisObject, oldList), ICollection))
+            cmdList.AddRange(thisObject.GetCommands(thisObject, oldList))
         Next
 
         For index = 0 To oldList.Count - 1
-            thisObject = CType(oldList.Item(index), EIGRP)
+            thisObject = oldList.Item(index)
             If thisObject.Exists(newList) < 0 Then
                 ' The check above means the ProcessID is not in newList, so the call returns a
                 ' full block. Item(0) is its "router eigrp N" line, e.g. "no router eigrp 10".
@@ -93,7 +93,7 @@ Public Class EIGRP
                 cmdList.Add(" no auto-summary")
             End If
             For Each netItem As Network In thisItem.Networks
-                cmdList.AddRange(CType(netItem.GetCommands(netItem), ICollection))
+                cmdList.AddRange(netItem.GetCommands(netItem))
             Next
             cmdList.Add("exit")
         End If
@@ -144,7 +144,7 @@ Public Class EIGRP
         Dim index As Integer
         Dim tempObject As EIGRP
         For index = 0 To thisList.Count - 1
-            tempObject = CType(thisList.Item(index), EIGRP)
+            tempObject = thisList.Item(index)
             If Me.ProcessID = tempObject.ProcessID Then Exit For
         Next
         ' With no match, the loop ends with index equal to Count, and this test turns that into

@@ -120,12 +120,12 @@ Imports System.Runtime.InteropServices
         For index = 0 To newList.Count - 1
             ' newProfile is only the receiver here; the two-argument overload reads nothing from
             ' Me.
-            newProfile = CType(newList.Item(index), IKEProfile)
+            newProfile = newList.Item(index)
             Builder.AddRange(newProfile.GetCommands(newProfile, oldList))
         Next
 
         For index = 0 To oldList.Count - 1
-            newProfile = CType(oldList.Item(index), IKEProfile)
+            newProfile = oldList.Item(index)
             If newProfile.Exists(newList) < 0 Then
                 ' This profile is absent from newList, so the call takes the creation branch and
                 ' item 0 is always the "crypto isakmp profile" header. Prefixing "no" to it
@@ -197,7 +197,7 @@ Imports System.Runtime.InteropServices
             ' three-item list, and the check below turns that into -1. The first matching Name
             ' wins.
             For index = 0 To (thisList.Count - 1)
-                thisProfile = CType(thisList.Item(index), IKEProfile)
+                thisProfile = thisList.Item(index)
                 If Name = thisProfile.Name Then Exit For
             Next
 

@@ -271,7 +271,7 @@ Option Strict On
         Dim upI As Integer = 0
 
         For i = 0 To theList.Count - 1
-            anIface = CType(theList.Item(i), InterfaceZ)
+            anIface = theList.Item(i)
 
             If anIface.LineStatus = "up" And anIface.ProtocolStatus = "up" Then
                 upI = upI + 1

@@ -86,12 +86,12 @@ Public Class LocalPool
         Dim item As New LocalPool
         Dim I As Integer
         For I = 0 To newList.Count - 1
-            item = DirectCast(newList.Item(I), LocalPool)
+            item = newList.Item(I)
             items.AddRange(item.GetCommands(item, oldList))
         Next
         Dim tmp As String
         For I = 0 To oldList.Count - 1
-            item = DirectCast(oldList.Item(I), LocalPool)
+            item = oldList.Item(I)
             If item.Exists(newList) < 0 Then
                 ' The pool's name is absent from newList, so the overload always returns its add
                 ' command at index 0. Prefixing "no " turns it into the removal.
@@ -106,7 +106,7 @@ Public Class LocalPool
         Dim I As Integer
         I = thisPool.Exists(thisList)
         If I >= 0 Then
-            Dim tmpPool As LocalPool = DirectCast(thisList.Item(I), LocalPool)
+            Dim tmpPool As LocalPool = thisList.Item(I)
             ' The full command is reissued when any compared field differs. CacheSize and
             ' GroupName never appear in the command, but a change to either still triggers it.
             If Not tmpPool.ValueEquals(thisPool) Then
@@ -129,7 +129,7 @@ Public Class LocalPool
         Dim I As Integer
         Dim thisPool As New LocalPool
         For I = 0 To thisList.Count - 1
-            thisPool = DirectCast(thisList.Item(I), LocalPool)
+            thisPool = thisList.Item(I)
             If Me.Name = thisPool.Name Then
                 Exit For
             End If

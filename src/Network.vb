@@ -46,8 +46,8 @@ Public Class Network
     Public Function Exists(ByVal thisList As List(Of Network)) As Integer Implements ICommandBuilder(Of Network).Exists
         Dim I As Integer
         Dim thisItem As Network
-        For I = 0 To thisList.Count - 1I
-            thisItem = DirectCast(thisList.Item(I), Network)
+        For I = 0 To thisList.Count - 1
+            thisItem = thisList.Item(I)
             If Me.IPAddress.ValueEquals(thisItem.IPAddress) And Me.Area = thisItem.Area Then
                 Exit For
             End If
@@ -67,12 +67,12 @@ Public Class Network
         Dim item As New Network
         Dim I As Integer
         For I = 0 To newList.Count - 1
-            item = DirectCast(newList.Item(I), Network)
+            item = newList.Item(I)
             items.AddRange(item.GetCommands(item, oldList))
         Next
         Dim tmp As String
         For I = 0 To oldList.Count - 1
-            item = DirectCast(oldList.Item(I), Network)
+            item = oldList.Item(I)
             If item.Exists(newList) < 0 Then
                 ' The entry is absent from newList, so the single-item overload always returns
                 ' exactly one add command here. Prefixing "no " turns it into the removal.
@@ -110,7 +110,7 @@ Public Class Network
         Dim thisObject As Network
         For I As Integer = 0 To sourceList.Count - 1
             If targetList.Count > I Then
-                thisObject = DirectCast(targetList.Item(I), Network)
+                thisObject = targetList.Item(I)
                 thisObject.Copy(sourceList.Item(I))
             Else
                 thisObject = New Network

@@ -71,7 +71,7 @@ Public Class OSPF
         Dim i As Int32 = 0
         Dim thisOSPF As OSPF
         For i = 0 To thisList.Count - 1
-            thisOSPF = CType(thisList.Item(i), OSPF)
+            thisOSPF = thisList.Item(i)
             If Me.ProcessID = thisOSPF.ProcessID Then
                 Exit For
             End If
@@ -94,7 +94,7 @@ Public Class OSPF
         Dim cmd As String
         For i = 0 To newList.Count - 1
             thisOSPF = newList(i)
-            commandsArray.AddRange(CType(thisOSPF.GetCommands(thisOSPF, oldList), ICollection))
+            commandsArray.AddRange(thisOSPF.GetCommands(thisOSPF, oldList))
         Next
         For i = 0 To oldList.Count - 1
             thisOSPF = oldList(i)
