@@ -119,18 +119,18 @@ Public Class AccessList
             Throw New ArgumentException("Given collection is null. Cannot determine next ACL number.")
         End If
 
-        Dim a As Integer
-        a = 100
-        Dim las As New ArrayList
+        Dim nextNumber As Integer
+        nextNumber = 100
+        Dim usedNumbers As New ArrayList
         For Each acl As AccessList In theList
             If acl.Number > 0 Then
-                las.Add(acl.Number)
+                usedNumbers.Add(acl.Number)
             End If
         Next
-        Do Until Not las.Contains(a)
-            a = a + 1
+        Do Until Not usedNumbers.Contains(nextNumber)
+            nextNumber = nextNumber + 1
         Loop
-        Return a
+        Return nextNumber
     End Function
     ''' <summary>
     ''' Additions and replacements for every new list come first, then one removal for each old
@@ -139,20 +139,20 @@ Public Class AccessList
     Public Function GetCommands(ByVal newList As List(Of AccessList), ByVal oldList As List(Of AccessList)) As ArrayList
         Dim i As Integer
         Dim s As String
-        Dim las As New ArrayList
-        Dim newACL As New AccessList
+        Dim commands As New ArrayList
+        Dim acl As New AccessList
         For i = 0 To newList.Count - 1
-            newACL = newList.Item(i)
-            las.AddRange(newACL.GetCommands(newACL, oldList))
+            acl = newList.Item(i)
+            commands.AddRange(acl.GetCommands(acl, oldList))
         Next
         For i = 0 To oldList.Count - 1
-            newACL = oldList.Item(i)
-            If newACL.Exists(newList) < 0 Then
-                s = "no access-list " & newACL.Name
-                las.Add(s)
+            acl = oldList.Item(i)
+            If acl.Exists(newList) < 0 Then
+                s = "no access-list " & acl.Name
+                commands.Add(s)
             End If
         Next
-        Return las
+        Return commands
     End Function
     ''' <summary>
     ''' An unchanged list yields no commands. A changed list is removed as a whole and all its
@@ -161,23 +161,23 @@ Public Class AccessList
     Public Function GetCommands(ByVal thisACL As AccessList, ByVal thisList As List(Of AccessList)) As ArrayList
         Dim i As Integer
         Dim oldACL As AccessList
-        Dim las As New ArrayList
+        Dim commands As New ArrayList
         i = thisACL.Exists(thisList)
         If i >= 0 Then
             oldACL = thisList.Item(i)
             If Not oldACL.ValueEquals(thisACL) Then
-                las.Add("no access-list " & thisACL.Name)
+                commands.Add("no access-list " & thisACL.Name)
             Else
-                Return las
+                Return commands
             End If
         End If
         For i = 0 To thisACL.ACLLines.Count - 1
             ' Lines whose command text is empty are skipped.
             If Not String.IsNullOrEmpty(thisACL.ACLLines.Item(i).getFullCommand) Then
-                las.Add("access-list " & thisACL.Name & " " & thisACL.ACLLines.Item(i).getFullCommand)
+                commands.Add("access-list " & thisACL.Name & " " & thisACL.ACLLines.Item(i).getFullCommand)
             End If
         Next
-        Return las
+        Return commands
     End Function
 
     ''' <summary>
@@ -204,19 +204,19 @@ Public Class AccessList
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As System.Collections.Generic.List(Of AccessList), ByRef sourceList As System.Collections.Generic.List(Of AccessList)) As Boolean
         Dim i As Integer
-        Dim count_alread As Integer
-        Dim toMe As AccessList
+        Dim targetCount As Integer
+        Dim target As AccessList
 
-        count_alread = targetList.Count
+        targetCount = targetList.Count
 
         For i = 0 To sourceList.Count - 1
-            If i < count_alread Then
-                toMe = targetList.Item(i)
-                toMe.Copy(sourceList.Item(i))
+            If i < targetCount Then
+                target = targetList.Item(i)
+                target.Copy(sourceList.Item(i))
             Else
-                toMe = New AccessList
-                toMe.Copy(sourceList.Item(i))
-                targetList.Add(toMe)
+                target = New AccessList
+                target.Copy(sourceList.Item(i))
+                targetList.Add(target)
             End If
         Next
 

@@ -169,19 +169,19 @@ Public Class AccessListLine
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As System.Collections.Generic.List(Of AccessListLine), ByRef sourceList As System.Collections.Generic.List(Of AccessListLine)) As Boolean
         Dim i As Integer
-        Dim count_alread As Integer
-        Dim toMe As AccessListLine
+        Dim targetCount As Integer
+        Dim target As AccessListLine
 
-        count_alread = targetList.Count
+        targetCount = targetList.Count
 
         For i = 0 To sourceList.Count - 1
-            If i < count_alread Then
-                toMe = targetList.Item(i)
-                toMe.Copy(sourceList.Item(i))
+            If i < targetCount Then
+                target = targetList.Item(i)
+                target.Copy(sourceList.Item(i))
             Else
-                toMe = New AccessListLine
-                toMe.Copy(sourceList.Item(i))
-                targetList.Add(toMe)
+                target = New AccessListLine
+                target.Copy(sourceList.Item(i))
+                targetList.Add(target)
             End If
         Next
 

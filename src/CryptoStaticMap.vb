@@ -242,16 +242,16 @@ Public Class CryptoStaticMap
     Public Function Exists(ByVal thisList As List(Of CryptoStaticMap)) As Int32 Implements ICommandBuilder(Of CryptoStaticMap).Exists
         ' Matching uses Name only and returns the first hit. A Nothing list gives -1.
         If thisList Is Nothing Then Return -1
-        Dim thisItem As Int32
-        Dim sinet As New CryptoStaticMap
-        For thisItem = 0 To thisList.Count - 1
-            sinet = thisList.Item(thisItem)
-            If Name = sinet.Name Then Exit For
+        Dim index As Int32
+        Dim thisMap As New CryptoStaticMap
+        For index = 0 To thisList.Count - 1
+            thisMap = thisList.Item(index)
+            If Name = thisMap.Name Then Exit For
         Next
-        ' With no match the loop leaves thisItem equal to Count, so this test yields -1. An empty
+        ' With no match the loop leaves index equal to Count, so this test yields -1. An empty
         ' list yields -1 the same way.
-        If thisItem < thisList.Count And thisList.Count > 0 Then
-            Return thisItem
+        If index < thisList.Count And thisList.Count > 0 Then
+            Return index
         Else
             Return -1
         End If

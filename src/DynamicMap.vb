@@ -85,8 +85,8 @@ Public Class DynamicMap
     End Sub
 
     Public Function Clone() As DynamicMap
-        Dim NewClass As New DynamicMap
-        With NewClass
+        Dim newMap As New DynamicMap
+        With newMap
             .Name = Me.Name
             ' Clone returns Object, and the cast throws InvalidCastException if the result is not
             ' a TransformSet.
@@ -95,7 +95,7 @@ Public Class DynamicMap
             .SecAssocLifetimeSeconds = Me.SecAssocLifetimeSeconds
             .ReverseRoute = Me.ReverseRoute
         End With
-        Return NewClass
+        Return newMap
     End Function
 
 #End Region

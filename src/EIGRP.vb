@@ -57,8 +57,8 @@ Public Class EIGRP
             If thisObject.Exists(newList) < 0 Then
                 ' The check above means the ProcessID is not in newList, so the call returns a
                 ' full block. Item(0) is its "router eigrp N" line, e.g. "no router eigrp 10".
-                Dim cmap As String = "no " + thisObject.GetCommands(thisObject, newList).Item(0).ToString
-                cmdList.Add(cmap)
+                Dim removeCommand As String = "no " + thisObject.GetCommands(thisObject, newList).Item(0).ToString
+                cmdList.Add(removeCommand)
             End If
         Next
 
@@ -107,8 +107,8 @@ Public Class EIGRP
     ''' instance.
     ''' </summary>
     Public Function Clone() As IRoutingProtocol Implements IRoutingProtocol.Clone
-        Dim ro As New EIGRP
-        With ro
+        Dim newEIGRP As New EIGRP
+        With newEIGRP
             .ProtocolName = Me.ProtocolName
             .ProcessID = Me.ProcessID
             .AutoSummary = Me.AutoSummary
@@ -116,7 +116,7 @@ Public Class EIGRP
                 .Networks.Add(netItem.Clone)
             Next
         End With
-        Return ro
+        Return newEIGRP
     End Function
 
     ''' <summary>

@@ -253,11 +253,11 @@
     Public Shared Function CopyList(ByRef targetList As List(Of GroupPolicy), _
                                     ByVal sourceList As List(Of GroupPolicy)) As Boolean
         Dim i As Integer
-        Dim z As Integer
+        Dim sourceCount As Integer
         Dim targetObj As GroupPolicy
 
-        z = sourceList.Count
-        For i = 0 To z - 1
+        sourceCount = sourceList.Count
+        For i = 0 To sourceCount - 1
             If i + 1 <= targetList.Count Then
                 'copies from the old collection
                 targetObj = targetList(i)

@@ -215,8 +215,8 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
     End Function
 
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim newie As New IKEPolicy
-        With newie
+        Dim newPolicy As New IKEPolicy
+        With newPolicy
             .Priority = Priority
             .Encryption = Encryption
             .Hash = Hash
@@ -225,7 +225,7 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
             .PolicyType = PolicyType
             .Lifetime = CType(Lifetime.Clone(), Timer)
         End With
-        Return newie
+        Return newPolicy
     End Function
 
     ''' <summary>
@@ -250,18 +250,18 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
     ''' count and appended after that. Target entries beyond the source's count are removed.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As List(Of IKEPolicy), ByRef sourceList As List(Of IKEPolicy)) As Boolean
-        Dim thisNI As IKEPolicy
+        Dim target As IKEPolicy
         Dim i As Integer
         Dim targetCount As Integer
         targetCount = targetList.Count
         For i = 0 To sourceList.Count - 1
             If i < targetCount Then
-                thisNI = targetList.Item(i)
-                thisNI.Copy(sourceList.Item(i))
+                target = targetList.Item(i)
+                target.Copy(sourceList.Item(i))
             Else
-                thisNI = New IKEPolicy
-                thisNI.Copy(sourceList.Item(i))
-                targetList.Add(thisNI)
+                target = New IKEPolicy
+                target.Copy(sourceList.Item(i))
+                targetList.Add(target)
             End If
         Next
         If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)

@@ -54,23 +54,23 @@ Imports SDMClasses.EqualityComparers
     ''' </summary>
     Public Function GetCommands(ByVal newList As List(Of IPSecProfile), ByVal oldList As List(Of IPSecProfile)) As System.Collections.ArrayList Implements ICommandBuilder(Of IPSecProfile).GetCommands
         Dim newCommands As System.Collections.ArrayList = New System.Collections.ArrayList
-        Dim thisIt As Integer
+        Dim index As Integer
         Dim thisIPSec As IPSecProfile = New IPSecProfile
-        For thisIt = 0 To newList.Count - 1
-            thisIPSec = newList.Item(thisIt)
+        For index = 0 To newList.Count - 1
+            thisIPSec = newList.Item(index)
             newCommands.AddRange(thisIPSec.GetCommands(thisIPSec, oldList))
         Next
 
-        Dim Com As String
-        For thisIt = 0 To oldList.Count - 1
-            thisIPSec = oldList.Item(thisIt)
+        Dim removeCommand As String
+        For index = 0 To oldList.Count - 1
+            thisIPSec = oldList.Item(index)
             If thisIPSec.Exists(newList) < 0 Then
                 ' B is absent from newList, so the create branch runs and Item(0) is always the
                 ' header line.
-                Com = "no " & thisIPSec.GetCommands(thisIPSec, newList).Item(0).ToString
-                newCommands.Add(Com)
+                removeCommand = "no " & thisIPSec.GetCommands(thisIPSec, newList).Item(0).ToString
+                newCommands.Add(removeCommand)
             End If
-        Next thisIt
+        Next index
 
         Return newCommands
     End Function
@@ -144,13 +144,13 @@ Imports SDMClasses.EqualityComparers
     ''' Unlike Copy, this assigns new child objects taken from each child's Clone.
     ''' </summary>
     Function Clone() As Object Implements System.ICloneable.Clone
-        Dim this As New IPSecProfile
-        With this
+        Dim newProfile As New IPSecProfile
+        With newProfile
             .Name = Me.Name
             .TransformSet = CType(Me.TransformSet.Clone, TransformSet)
             .IKEProfile = CType(Me.IKEProfile.Clone, IKEProfile)
         End With
-        Return this
+        Return newProfile
     End Function
 
     ''' <summary>

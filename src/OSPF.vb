@@ -125,11 +125,11 @@ Public Class OSPF
     ''' Membership is tested for thisItem, and the commands are built from it too.
     ''' </summary>
     Public Function GetCommands(ByVal thisItem As OSPF, ByVal thisList As System.Collections.Generic.List(Of OSPF)) As System.Collections.ArrayList Implements ICommandBuilder(Of OSPF).GetCommands
-        Dim Exists As Integer
+        Dim index As Integer
         Dim commandsArray As New System.Collections.ArrayList
         Dim thisNetwork As Network
-        Exists = thisItem.Exists(thisList)
-        If Exists < 0 Then
+        index = thisItem.Exists(thisList)
+        If index < 0 Then
             commandsArray.Add("router ospf " & thisItem.ProcessID)
             For Each thisNetwork In thisItem.Networks
                 commandsArray.AddRange(thisNetwork.GetCommands(thisNetwork))

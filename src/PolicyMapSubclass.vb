@@ -86,18 +86,18 @@ Imports SDMClasses.EqualityComparers
     ''' 2 overwrite the first two and drop the third. A Nothing source element makes Copy throw.
     ''' </summary>
     Public Shared Function CopyList(ByRef targetList As Generic.List(Of PolicyMapSubclass), ByRef sourceList As Generic.List(Of PolicyMapSubclass)) As Boolean
-        Dim solo As PolicyMapSubclass
+        Dim target As PolicyMapSubclass
         Dim indx As Integer
         Dim targetListCount As Integer = targetList.Count()
 
         For indx = 0 To sourceList.Count - 1
             If targetListCount >= indx + 1 Then
-                solo = targetList.Item(indx)
-                solo.Copy(sourceList.Item(indx))
+                target = targetList.Item(indx)
+                target.Copy(sourceList.Item(indx))
             Else
-                solo = New PolicyMapSubclass()
-                solo.Copy(sourceList.Item(indx))
-                targetList.Add(solo)
+                target = New PolicyMapSubclass()
+                target.Copy(sourceList.Item(indx))
+                targetList.Add(target)
             End If
         Next
         If targetList.Count > sourceList.Count Then targetList.RemoveRange(sourceList.Count, targetList.Count - sourceList.Count)

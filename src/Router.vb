@@ -375,9 +375,9 @@ Imports SDMClasses.EqualityComparers
 
     Public Sub AddDhcpPool(ByVal pDhcpPool As String)
         Dim ser As New BosonSerialization.Serializer
-        Dim tempA As Object = ser.DeserializeObject(pDhcpPool)
-        If GetType(DhcpPool).ToString = tempA.GetType.ToString Then
-            Dim dhcpPool As DhcpPool = CType(tempA, DhcpPool)
+        Dim tempPool As Object = ser.DeserializeObject(pDhcpPool)
+        If GetType(DhcpPool).ToString = tempPool.GetType.ToString Then
+            Dim dhcpPool As DhcpPool = CType(tempPool, DhcpPool)
             DhcpPoolsObj.Add(dhcpPool)
         End If
     End Sub

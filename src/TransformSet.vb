@@ -93,9 +93,9 @@ Public Class TransformSet
 
     Public Function Clone() As Object Implements System.ICloneable.Clone
 
-        Dim trOb As New TransformSet
+        Dim newSet As New TransformSet
 
-        With trOb
+        With newSet
             .Name = Me.Name
             .DataIntegrity = Me.DataIntegrity
             .IntegrityAlgorithm = Me.IntegrityAlgorithm
@@ -106,7 +106,7 @@ Public Class TransformSet
             .IPCompression = Me.IPCompression
         End With
 
-        Return trOb
+        Return newSet
 
     End Function
 
@@ -158,11 +158,11 @@ Public Class TransformSet
         If tSetList Is Nothing Then Return -1
 
         Dim intFound As Integer
-        Dim X As New TransformSet
+        Dim thisSet As New TransformSet
         For intFound = 0 To tSetList.Count - 1 Step 1
-            X = tSetList.Item(intFound)
+            thisSet = tSetList.Item(intFound)
             'This doesn't support more than two transform sets as they would have the same name.
-            If Me.Name = X.Name Then Exit For
+            If Me.Name = thisSet.Name Then Exit For
         Next
         If intFound < tSetList.Count And tSetList.Count > 0 Then
             Return intFound

@@ -78,10 +78,10 @@
     Public Function Exists(ByVal thisList As List(Of Tunnel)) As Integer Implements SDMClasses.ICommandBuilder(Of Tunnel).Exists
         If thisList Is Nothing Then Return -1
         Dim i As Integer
-        Dim Tunnel As Tunnel
+        Dim thisTunnel As Tunnel
         For i = 0 To thisList.Count - 1
-            Tunnel = thisList(i)
-            If Me.ValueEquals(Tunnel) Then
+            thisTunnel = thisList(i)
+            If Me.ValueEquals(thisTunnel) Then
                 Exit For
             End If
         Next
@@ -101,17 +101,17 @@
     Public Function GetCommands(ByVal newList As List(Of Tunnel), ByVal oldList As List(Of Tunnel)) As ArrayList Implements SDMClasses.ICommandBuilder(Of Tunnel).GetCommands
         Dim i As Integer
         Dim Commands As New ArrayList
-        Dim Tunnel As New Tunnel
+        Dim thisTunnel As New Tunnel
         For i = 0 To newList.Count - 1
-            Tunnel = newList(i)
-            Commands.AddRange(Tunnel.GetCommands(Tunnel, oldList))
+            thisTunnel = newList(i)
+            Commands.AddRange(thisTunnel.GetCommands(thisTunnel, oldList))
         Next
         For i = 0 To oldList.Count - 1
-            Tunnel = oldList(i)
-            If (Tunnel.Exists(newList)) < 0 Then
+            thisTunnel = oldList(i)
+            If (thisTunnel.Exists(newList)) < 0 Then
                 ' The tunnel is absent from newList, so its full line list comes back and Item(0)
                 ' exists. With MTU 1400 this gives "no  ip mtu 1400".
-                Dim sCommand As String = "no " & Tunnel.GetCommands(Tunnel, newList).Item(0).ToString()
+                Dim sCommand As String = "no " & thisTunnel.GetCommands(thisTunnel, newList).Item(0).ToString()
                 Commands.Add(sCommand)
             End If
         Next
