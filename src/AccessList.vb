@@ -92,7 +92,7 @@ Public Class AccessList
         If thisList Is Nothing Then
             Return -1
         End If
-        Dim thisAcl As New AccessList
+        Dim thisAcl As AccessList
         Dim i As Integer
         i = 0
         For i = 0 To thisList.Count - 1
@@ -140,7 +140,7 @@ Public Class AccessList
         Dim i As Integer
         Dim s As String
         Dim commands As New ArrayList
-        Dim acl As New AccessList
+        Dim acl As AccessList
         For i = 0 To newList.Count - 1
             acl = newList.Item(i)
             commands.AddRange(acl.GetCommands(acl, oldList))

@@ -164,7 +164,7 @@ Public Class CryptoStaticMap
         ' each old map whose Name is absent from newList. Maps are paired by Name only, so a
         ' renamed map is removed under its old name and added under its new one.
         Dim commandList As New ArrayList
-        Dim thisCMap As New CryptoStaticMap
+        Dim thisCMap As CryptoStaticMap
         '- update/add sets
         For i As Int32 = 0 To newList.Count - 1
             thisCMap = newList.Item(i)
@@ -243,7 +243,7 @@ Public Class CryptoStaticMap
         ' Matching uses Name only and returns the first hit. A Nothing list gives -1.
         If thisList Is Nothing Then Return -1
         Dim index As Int32
-        Dim thisMap As New CryptoStaticMap
+        Dim thisMap As CryptoStaticMap
         For index = 0 To thisList.Count - 1
             thisMap = thisList.Item(index)
             If Name = thisMap.Name Then Exit For

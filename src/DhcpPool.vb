@@ -264,7 +264,7 @@ Partial Public Class DhcpPool
     Public Overloads Function GetCommands(ByVal newList As List(Of DhcpPool), ByVal oldList As List(Of DhcpPool)) As ArrayList Implements ICommandBuilder(Of DhcpPool).GetCommands
         Dim tCommands As New ArrayList
         Dim i As Integer
-        Dim tSrc As New DhcpPool
+        Dim tSrc As DhcpPool
         Dim tStr As String
 
         For i = 0 To newList.Count - 1

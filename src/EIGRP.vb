@@ -44,7 +44,7 @@ Public Class EIGRP
     Public Overloads Function GetCommands(ByVal newList As List(Of EIGRP), ByVal oldList As List(Of EIGRP)) As ArrayList Implements ICommandBuilder(Of EIGRP).GetCommands
         Dim index As Integer
         Dim cmdList As New ArrayList
-        Dim thisObject As New EIGRP
+        Dim thisObject As EIGRP
 
         For index = 0 To newList.Count - 1
             thisObject = newList.Item(index)

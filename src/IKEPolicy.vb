@@ -89,7 +89,7 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
     Public Overloads Function GetCommands(ByVal newList As List(Of IKEPolicy), ByVal oldList As List(Of IKEPolicy)) As ArrayList Implements ICommandBuilder(Of IKEPolicy).GetCommands
         Dim i As Integer
         Dim cmds As ArrayList = New ArrayList()
-        Dim ikePol As IKEPolicy = New IKEPolicy
+        Dim ikePol As IKEPolicy
         Dim thisCmd As String
 
         For i = 0 To newList.Count - 1
@@ -166,7 +166,7 @@ Public Class IKEPolicy : Implements ICommandBuilder(Of IKEPolicy), ICopy(Of IKEP
     End Function
 
     Public Function Exists(ByVal thisList As List(Of IKEPolicy)) As Integer Implements ICommandBuilder(Of IKEPolicy).Exists
-        Dim thisIKEPol As New IKEPolicy
+        Dim thisIKEPol As IKEPolicy
         Dim i As Integer
         ' A Nothing list is treated as having no match.
         If Not thisList Is Nothing Then

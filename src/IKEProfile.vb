@@ -113,7 +113,7 @@ Imports System.Runtime.InteropServices
         ' are emitted first and removals after. So a profile renamed from A to B yields the block
         ' creating B before "no crypto isakmp profile A".
         Dim Builder As New ArrayList
-        Dim newProfile As New IKEProfile
+        Dim newProfile As IKEProfile
         Dim stringTemp As String
 
         Dim index As Integer
@@ -192,7 +192,7 @@ Imports System.Runtime.InteropServices
 
         If Not thisList Is Nothing Then
             Dim index As Integer
-            Dim thisProfile As New IKEProfile
+            Dim thisProfile As IKEProfile
             ' When nothing matches, the loop ends with index equal to Count, for example 3 for a
             ' three-item list, and the check below turns that into -1. The first matching Name
             ' wins.

@@ -55,7 +55,7 @@ Imports SDMClasses.EqualityComparers
     Public Function GetCommands(ByVal newList As List(Of IPSecProfile), ByVal oldList As List(Of IPSecProfile)) As System.Collections.ArrayList Implements ICommandBuilder(Of IPSecProfile).GetCommands
         Dim newCommands As System.Collections.ArrayList = New System.Collections.ArrayList
         Dim index As Integer
-        Dim thisIPSec As IPSecProfile = New IPSecProfile
+        Dim thisIPSec As IPSecProfile
         For index = 0 To newList.Count - 1
             thisIPSec = newList.Item(index)
             newCommands.AddRange(thisIPSec.GetCommands(thisIPSec, oldList))
@@ -113,7 +113,7 @@ Imports SDMClasses.EqualityComparers
     Public Function Exists(ByVal thisList As List(Of IPSecProfile)) As Integer Implements ICommandBuilder(Of IPSecProfile).Exists
         If thisList Is Nothing Then Return -1
         Dim thisIndex As Integer
-        Dim thisIPSec As IPSecProfile = New IPSecProfile
+        Dim thisIPSec As IPSecProfile
         For thisIndex = 0 To thisList.Count - 1
             thisIPSec = thisList.Item(thisIndex)
             If Me.Name = thisIPSec.Name Then Exit For

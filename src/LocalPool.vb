@@ -83,7 +83,7 @@ Public Class LocalPool
     Public Function GetCommands(ByVal newList As List(Of LocalPool), _
                                       ByVal oldList As List(Of LocalPool)) As ArrayList Implements ICommandBuilder(Of LocalPool).GetCommands
         Dim items As New ArrayList
-        Dim item As New LocalPool
+        Dim item As LocalPool
         Dim I As Integer
         For I = 0 To newList.Count - 1
             item = newList.Item(I)
@@ -127,7 +127,7 @@ Public Class LocalPool
     Public Function Exists(ByVal thisList As List(Of LocalPool)) As Integer Implements ICommandBuilder(Of LocalPool).Exists
         If thisList Is Nothing Then Return -1
         Dim I As Integer
-        Dim thisPool As New LocalPool
+        Dim thisPool As LocalPool
         For I = 0 To thisList.Count - 1
             thisPool = thisList.Item(I)
             If Me.Name = thisPool.Name Then

@@ -64,7 +64,7 @@ Public Class Network
     Public Function GetCommands(ByVal newList As List(Of Network), _
                            ByVal oldList As List(Of Network)) As ArrayList Implements ICommandBuilder(Of Network).GetCommands
         Dim items As New ArrayList
-        Dim item As New Network
+        Dim item As Network
         Dim I As Integer
         For I = 0 To newList.Count - 1
             item = newList.Item(I)

@@ -90,7 +90,7 @@ Public Class OSPF
     Public Function GetCommands(ByVal newList As System.Collections.Generic.List(Of OSPF), ByVal oldList As System.Collections.Generic.List(Of OSPF)) As System.Collections.ArrayList Implements ICommandBuilder(Of OSPF).GetCommands
         Dim i As Int32
         Dim commandsArray As New System.Collections.ArrayList
-        Dim thisOSPF As New OSPF
+        Dim thisOSPF As OSPF
         Dim cmd As String
         For i = 0 To newList.Count - 1
             thisOSPF = newList(i)

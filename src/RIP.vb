@@ -119,7 +119,7 @@ Imports System.Collections.Generic
     Public Function GetCommands(ByVal newList As List(Of RIP), ByVal oldList As List(Of RIP)) As ArrayList Implements ICommandBuilder(Of RIP).GetCommands
         Dim index As Integer
         Dim commands As New ArrayList
-        Dim thisRip As New RIP
+        Dim thisRip As RIP
 
         For index = 0 To newList.Count - 1
             thisRip = newList(index)

@@ -152,7 +152,7 @@ Imports SDMClasses.EqualityComparers
     ''' Serializable, or Serialize throws SerializationException.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim NewRouter As New Router
+        Dim NewRouter As Router
         Dim GenericSerializerObj As New BinaryFormatter
         Dim streamObj As New MemoryStream
         GenericSerializerObj.Serialize(streamObj, Me)

@@ -111,7 +111,7 @@ Public Class StaticRouting
         Dim thisCommands As ArrayList = New ArrayList
         Dim thisItem As String
         Dim intIndex As Integer
-        Dim thisSR As New StaticRouting
+        Dim thisSR As StaticRouting
 
         For intIndex = 0 To newList.Count - 1 Step 1
             thisSR = newList.Item(intIndex)

@@ -158,7 +158,7 @@ Public Class TransformSet
         If tSetList Is Nothing Then Return -1
 
         Dim intFound As Integer
-        Dim thisSet As New TransformSet
+        Dim thisSet As TransformSet
         For intFound = 0 To tSetList.Count - 1 Step 1
             thisSet = tSetList.Item(intFound)
             'This doesn't support more than two transform sets as they would have the same name.
@@ -181,7 +181,7 @@ Public Class TransformSet
         Dim intIndex As Integer
 
         Dim removeCommand As String
-        Dim thisTSet As New TransformSet
+        Dim thisTSet As TransformSet
 
         For intIndex = 0 To newTSetList.Count - 1 Step 1
             thisTSet = newTSetList.Item(intIndex)

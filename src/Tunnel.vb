@@ -101,7 +101,7 @@
     Public Function GetCommands(ByVal newList As List(Of Tunnel), ByVal oldList As List(Of Tunnel)) As ArrayList Implements SDMClasses.ICommandBuilder(Of Tunnel).GetCommands
         Dim i As Integer
         Dim Commands As New ArrayList
-        Dim thisTunnel As New Tunnel
+        Dim thisTunnel As Tunnel
         For i = 0 To newList.Count - 1
             thisTunnel = newList(i)
             Commands.AddRange(thisTunnel.GetCommands(thisTunnel, oldList))
