@@ -268,19 +268,19 @@ Option Strict On
 
         Dim anIface As InterfaceZ
         Dim i As Integer = 0
-        Dim upI As Integer = 0
+        Dim upCount As Integer = 0
 
         For i = 0 To theList.Count - 1
             anIface = theList.Item(i)
 
             If anIface.LineStatus = "up" And anIface.ProtocolStatus = "up" Then
-                upI = upI + 1
+                upCount = upCount + 1
             Else
                 'do nothing
             End If
         Next
 
-        Return upI
+        Return upCount
 
     End Function
 

@@ -48,12 +48,12 @@ Public Class Policy
     ''' into a new list on every call.
     ''' </summary>
     Public Function getCheckedApplications() As ApplicationBindingList
-        Dim test As New List(Of Application)
-        test.AddRange(Email.getCheckedApplications())
-        test.AddRange(ApplicationsAndProtocols.getCheckedApplications())
-        test.AddRange(Http.getCheckedSettings())
-        test.AddRange(HeaderOptions.getCheckedSettings())
-        test.AddRange(ContentOptions.getCheckedSettings())
+        Dim checkedApps As New List(Of Application)
+        checkedApps.AddRange(Email.getCheckedApplications())
+        checkedApps.AddRange(ApplicationsAndProtocols.getCheckedApplications())
+        checkedApps.AddRange(Http.getCheckedSettings())
+        checkedApps.AddRange(HeaderOptions.getCheckedSettings())
+        checkedApps.AddRange(ContentOptions.getCheckedSettings())
 
         ' One placeholder row stands for all of IM and P2P rather than one row per protocol. It is
         ' left unchecked.
@@ -69,7 +69,7 @@ Public Class Policy
                 .Options = ""
                 .Description = "View/Edit Application Security"
             End With
-            test.Add(AppSecApp)
+            checkedApps.Add(AppSecApp)
         End If
 
         ' When URL filtering is enabled, an unchecked http row is added so the list shows HTTP.
@@ -86,14 +86,14 @@ Public Class Policy
                 .Options = ""
                 .Description = "HTTP Protocol"
             End With
-            test.Add(httpApp)
+            checkedApps.Add(httpApp)
         End If
 
         ' Runs after both placeholder rows are added, so they take part in duplicate removal.
-        test = Application.removeDuplicates(test)
+        checkedApps = Application.removeDuplicates(checkedApps)
 
         Dim returnList As New ApplicationBindingList
-        returnList.Copy(test)
+        returnList.Copy(checkedApps)
 
         Return returnList
     End Function
