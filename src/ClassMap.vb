@@ -137,11 +137,11 @@ ComClass(ClassMap.ClassId, ClassMap.InterfaceId, ClassMap.EventsId)> _
     Public Shared Function CopyList(ByRef targetList As List(Of ClassMap), ByRef sourceList As List(Of ClassMap)) As Boolean
         ' Go through each item doing a copy operation and if extra items exist, add them
         Dim iCnt As Integer
-        Dim x As Integer = targetList.Count
+        Dim targetCount As Integer = targetList.Count
         'in most cases the lists will be unequal, thus assign the one that's missing
         For iCnt = 0 To sourceList.Count - 1
             Dim newClassMap As ClassMap
-            If iCnt < x Then
+            If iCnt < targetCount Then
                 newClassMap = targetList(iCnt)
                 newClassMap.Copy(sourceList(iCnt))
             Else
@@ -312,11 +312,11 @@ Public Class ClassMapMatchType
     Public Shared Function CopyList(ByRef targetList As List(Of ClassMapMatchType), ByRef sourceList As List(Of ClassMapMatchType)) As Boolean
         ' Go through each item doing a copy operation and if extra items exist, add them
         Dim iCnt As Integer
-        Dim x As Integer = targetList.Count
+        Dim targetCount As Integer = targetList.Count
         'in most cases the lists will be unequal, thus assign the one that's missing
         For iCnt = 0 To sourceList.Count - 1
             Dim newCMM As ClassMapMatchType
-            If iCnt < x Then
+            If iCnt < targetCount Then
                 newCMM = targetList(iCnt)
                 newCMM.Copy(sourceList(iCnt))
             Else

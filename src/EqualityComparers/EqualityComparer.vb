@@ -36,11 +36,11 @@ Namespace EqualityComparers
             If obj Is Nothing Then Return 0
 
             Dim hash As Integer = 1
-            Dim ccomp As New ClassMapEqualityComparer
+            Dim classMapComparer As New ClassMapEqualityComparer
             ' Equals compares class maps with ValueEquals, so their hash comes from
             ' ClassMapEqualityComparer rather than the class map's own GetHashCode. A null field
             ' adds nothing and leaves the hash as it was.
-            If obj.ClassMap IsNot Nothing Then hash = hash Xor ccomp.GetHashCode(obj.ClassMap)
+            If obj.ClassMap IsNot Nothing Then hash = hash Xor classMapComparer.GetHashCode(obj.ClassMap)
             If obj.Queuing IsNot Nothing Then hash = hash Xor obj.Queuing.GetHashCode()
             If obj.DSCP IsNot Nothing Then hash = hash Xor obj.DSCP.GetHashCode()
             hash = hash Xor obj.Percent.GetHashCode()
